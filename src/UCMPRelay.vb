@@ -5,7 +5,12 @@ Imports WELVEREN.Common
 ''' advances cTest.Step1 once per timer tick by matching the two display lines, and Click reacts to
 ''' the button texts set here.
 ''' </summary>
-Public Class UCMrelay
+Public Class UCMPRelay
+
+    ''' <summary>
+    ''' Main.Monitor_Timer_Tick reads this. Nothing sets it, so Main takes its automatic branch.
+    ''' </summary>
+    Public ForTestFlg As Boolean = False
 
     Dim retry_count As Integer = 0
     Dim executed_enter_flag As Boolean = False

@@ -34,6 +34,7 @@ Partial Class SelectTest
         Me.btn1.TabIndex = 0
         Me.btn1.Text = ""
         Me.btn1.UseVisualStyleBackColor = True
+        Me.btn1.Visible = False
         '
         'btn2
         '
@@ -43,6 +44,7 @@ Partial Class SelectTest
         Me.btn2.TabIndex = 1
         Me.btn2.Text = ""
         Me.btn2.UseVisualStyleBackColor = True
+        Me.btn2.Visible = False
         '
         'btn3
         '
@@ -52,6 +54,7 @@ Partial Class SelectTest
         Me.btn3.TabIndex = 2
         Me.btn3.Text = ""
         Me.btn3.UseVisualStyleBackColor = True
+        Me.btn3.Visible = False
         '
         'btn4
         '
@@ -61,6 +64,7 @@ Partial Class SelectTest
         Me.btn4.TabIndex = 3
         Me.btn4.Text = ""
         Me.btn4.UseVisualStyleBackColor = True
+        Me.btn4.Visible = False
         '
         'btn5
         '
@@ -70,6 +74,7 @@ Partial Class SelectTest
         Me.btn5.TabIndex = 4
         Me.btn5.Text = ""
         Me.btn5.UseVisualStyleBackColor = True
+        Me.btn5.Visible = False
         '
         'SelectTest
         '

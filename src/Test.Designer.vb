@@ -92,6 +92,7 @@ Partial Class Test
         Me.btn1.TabIndex = 5
         Me.btn1.Text = ""
         Me.btn1.UseVisualStyleBackColor = True
+        Me.btn1.Visible = False
         '
         'btn2
         '
@@ -101,6 +102,7 @@ Partial Class Test
         Me.btn2.TabIndex = 6
         Me.btn2.Text = ""
         Me.btn2.UseVisualStyleBackColor = True
+        Me.btn2.Visible = False
         '
         'btn3
         '
@@ -110,6 +112,7 @@ Partial Class Test
         Me.btn3.TabIndex = 7
         Me.btn3.Text = ""
         Me.btn3.UseVisualStyleBackColor = True
+        Me.btn3.Visible = False
         '
         'btn4
         '
@@ -119,6 +122,7 @@ Partial Class Test
         Me.btn4.TabIndex = 8
         Me.btn4.Text = ""
         Me.btn4.UseVisualStyleBackColor = True
+        Me.btn4.Visible = False
         '
         'btn5
         '
@@ -128,6 +132,7 @@ Partial Class Test
         Me.btn5.TabIndex = 9
         Me.btn5.Text = ""
         Me.btn5.UseVisualStyleBackColor = True
+        Me.btn5.Visible = False
         '
         'btn6
         '
@@ -137,6 +142,7 @@ Partial Class Test
         Me.btn6.TabIndex = 10
         Me.btn6.Text = ""
         Me.btn6.UseVisualStyleBackColor = True
+        Me.btn6.Visible = False
         '
         'btn7
         '
@@ -146,6 +152,7 @@ Partial Class Test
         Me.btn7.TabIndex = 11
         Me.btn7.Text = ""
         Me.btn7.UseVisualStyleBackColor = True
+        Me.btn7.Visible = False
         '
         'btn8
         '

@@ -148,41 +148,40 @@ Public Class Test
     ''' <summary>
     ''' テキストが空のボタンは表示しません。
     ''' </summary>
-    Private Sub SetB(ByVal btn As Button, ByVal txt As String)
-        btn.Text = txt
-        btn.Visible = (txt <> "")
+    Private Sub btn_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn1.TextChanged, btn2.TextChanged, btn3.TextChanged, btn4.TextChanged, btn5.TextChanged, btn6.TextChanged, btn7.TextChanged, btn8.TextChanged
+        CType(sender, Button).Visible = (CType(sender, Button).Text <> "")
     End Sub
 
     Public Sub B1(ByVal txt As String)
-        SetB(btn1, txt)
+        btn1.Text = txt
     End Sub
 
     Public Sub B2(ByVal txt As String)
-        SetB(btn2, txt)
+        btn2.Text = txt
     End Sub
 
     Public Sub B3(ByVal txt As String)
-        SetB(btn3, txt)
+        btn3.Text = txt
     End Sub
 
     Public Sub B4(ByVal txt As String)
-        SetB(btn4, txt)
+        btn4.Text = txt
     End Sub
 
     Public Sub B5(ByVal txt As String)
-        SetB(btn5, txt)
+        btn5.Text = txt
     End Sub
 
     Public Sub B6(ByVal txt As String)
-        SetB(btn6, txt)
+        btn6.Text = txt
     End Sub
 
     Public Sub B7(ByVal txt As String)
-        SetB(btn7, txt)
+        btn7.Text = txt
     End Sub
 
     Public Sub B8(ByVal txt As String)
-        SetB(btn8, txt)
+        btn8.Text = txt
     End Sub
 
     Public Function GetB1() As String

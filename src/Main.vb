@@ -224,9 +224,16 @@ Public Class Main
             Try
                 'シリアルポート接続
                 Serial1.Open()
+                ' Mono では DataReceived が発生しないため、受信データを受信イベントへ渡す
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                    rcvThread = New System.Threading.Thread(AddressOf MonoReceive)
+                    rcvThread.IsBackground = True
+                    rcvThread.Start()
+                End If
                 wait(500)
 
                 BufByte(0) = &HF6
+                Send_B(BufByte)
 
                 Dim i As Integer
                 For i = 0 To rcvbyte.Length - 1
@@ -253,6 +260,21 @@ Public Class Main
         Tim1.Enabled = True
     End Sub
 
+    Private rcvThread As System.Threading.Thread = Nothing
+    Private Sub MonoReceive()
+        Try
+            Do While Serial1.IsOpen AndAlso rcvThread Is System.Threading.Thread.CurrentThread
+                If Serial1.BytesToRead > 0 Then
+                    SerialPort1_DataReceived(Serial1, Nothing)
+                Else
+                    System.Threading.Thread.Sleep(20)
+                End If
+            Loop
+        Catch ex As Exception
+            'ポートが閉じられた
+        End Try
+    End Sub
+
     '-------------------------------------------------------------------------------
     ' シリアルポート切断
     '-------------------------------------------------------------------------------
@@ -261,6 +283,7 @@ Public Class Main
             Try
 
                 BufByte(0) = &HE1
+                Send_B(BufByte)
 
                 Serial1.Close()         'ｼﾘｱﾙﾎﾟｰﾄを閉じる
 

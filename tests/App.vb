@@ -1,0 +1,169 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program's main window on a UI thread of its own, the way the program shows it, and
+''' lets the tests click, wait and answer the MsgBoxes the program shows.
+''' </summary>
+Public Module App
+    Public Form As Main = Nothing
+    Private Failure As Exception = Nothing
+
+    ''' <summary>
+    ''' Opens the main window once, and leaves it disconnected with the platform not yet decided,
+    ''' as at a fresh start.
+    ''' </summary>
+    Public Sub Start()
+        If Form Is Nothing Then
+            Dim ready As New ManualResetEvent(False)
+            Dim t As New Thread(Sub()
+                                    Try
+                                        Form = New Main()
+                                        AddHandler Form.Shown, Sub() ready.Set()
+                                        Application.Run(Form)
+                                    Catch ex As Exception
+                                        Failure = ex
+                                        ready.Set()
+                                    End Try
+                                End Sub)
+            t.SetApartmentState(ApartmentState.STA)
+            t.IsBackground = True
+            t.Start()
+            Assert.True(ready.WaitOne(30000), "the main window did not open")
+            Assert.True(Failure Is Nothing, "" & If(Failure Is Nothing, "", Failure.ToString()))
+        End If
+        [Do](Sub()
+                 For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+                     If f Is cTest OrElse f Is cSelectTest Then f.Close()
+                     If f IsNot Form Then f.Hide()
+                 Next
+                 Form.Show()
+                 If Form.Serial1.IsOpen Then Form.cn.PerformClick()
+                 Form.Tim1.Enabled = False
+                 Form.Timer2.Enabled = False
+                 Form.Monitor_Timer.Enabled = False
+                 Form.btn1.Enabled = False
+             End Sub)
+        HardPlatform = 0
+        ConnectedBoard = 0
+        autojudged_unittype = 0
+        notgotoOCSSmenu = False
+        realtime_monitor_1 = ""
+        realtime_monitor_2 = ""
+    End Sub
+
+    ''' <summary>
+    ''' Runs f on the UI thread. A MsgBox that it opens unasked fails the test instead of blocking it.
+    ''' </summary>
+    Public Function UI(Of T)(ByVal f As Func(Of T)) As T
+        Dim r As IAsyncResult = Form.BeginInvoke(f)
+        If Not r.AsyncWaitHandle.WaitOne(30000) Then
+            Assert.True(False, "the window did not answer: " & Answer())
+        End If
+        Return CType(Form.EndInvoke(r), T)
+    End Function
+
+    Public Sub [Do](ByVal a As Action)
+        UI(Function()
+               a()
+               Return True
+           End Function)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks without waiting, for a click whose handler opens a MsgBox.
+    ''' </summary>
+    Public Sub Post(ByVal a As Action)
+        Form.BeginInvoke(a)
+    End Sub
+
+    Public Sub WaitFor(ByVal what As String, ByVal cond As Func(Of Boolean), Optional ByVal seconds As Integer = 40)
+        Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until UI(cond)
+            Assert.True(DateTime.Now < limit, "timed out waiting for " & what & " (display: " & realtime_monitor_1 & " / " & realtime_monitor_2 & ")")
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Waits for the MsgBox the program shows, closes it with the given answer and returns its
+    ''' caption and text as "caption: text".
+    ''' </summary>
+    Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal seconds As Integer = 40) As String
+        Dim box As Form = Nothing
+        WaitFor("a message box", Function()
+                                     box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                                     Return box IsNot Nothing
+                                 End Function, seconds)
+        Return UI(Function()
+                      Dim text As String = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                      box.DialogResult = result
+                      Return box.Text & ": " & text
+                  End Function)
+    End Function
+
+    ''' <summary>
+    ''' Sets the port in 接続設定 as a user does, clicks 接続 and waits for 決定.
+    ''' </summary>
+    Public Sub Connect(ByVal b As BoardRun)
+        Post(Sub() Form.com.PerformClick())
+        WaitFor("接続設定", Function() cSetUp.Visible)
+        [Do](Sub()
+                 cSetUp.cb1.Text = b.Port
+                 cSetUp.btn1.PerformClick()
+             End Sub)
+        [Do](Sub() Form.cn.PerformClick())
+        WaitFor("決定", Function() Form.btn1.Enabled AndAlso Form.cn.Text = "切断")
+    End Sub
+End Module
+
+''' <summary>
+''' The board stand-in (stubs/board) for one screen file, in a process of its own.
+''' </summary>
+Public Class BoardRun
+    Implements IDisposable
+
+    Private Shared Count As Integer = 0
+    Public ReadOnly Port As String
+    Private ReadOnly Proc As Process
+
+    Public Sub New(ByVal kind As String)
+        Dim here As String = AppDomain.CurrentDomain.BaseDirectory
+        Port = "/tmp/welveren-test-" & Process.GetCurrentProcess().Id & "-" & Interlocked.Increment(Count)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(here, "Board.exe") & """ " & Port & " """ & Path.Combine(here, "board", kind & ".txt") & """")
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
+        Proc = Process.Start(psi)
+        Dim said As String = Proc.StandardOutput.ReadLine()
+        If said Is Nothing Then said = Proc.StandardError.ReadToEnd()
+        Assert.Contains(Port, said)
+    End Sub
+
+    ''' <summary>
+    ''' Stops the board: the line stays, and nothing answers on it.
+    ''' </summary>
+    Public Sub Halt()
+        Process.Start("kill", "-STOP " & Proc.Id).WaitForExit()
+    End Sub
+
+    ''' <summary>
+    ''' 切断 first, as a user does before unplugging the board. A port that 接続 opened without an
+    ''' answer is left open by the program until it is restarted; it is closed here instead.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        [Do](Sub()
+                 If Form.cn.Text = "切断" Then
+                     Form.cn.PerformClick()
+                 ElseIf Form.Serial1.IsOpen Then
+                     Form.Serial1.Close()
+                 End If
+             End Sub)
+        Proc.Kill()
+        Proc.WaitForExit()
+        File.Delete(Port)
+    End Sub
+End Class

@@ -9,6 +9,7 @@
 ''' it a value screen: typed digits build the new value {n}, DEL takes one back, CR stores it as
 ''' {o}. {s} shows the seconds left before "after". {NAME} shows the stored value of screen NAME.
 ''' A key a screen does not list leaves that screen showing, and is answered by drawing it again.
+''' "include FILE" reads another screen file first, so a file can change a few of its screens.
 ''' "serial NNNN" is the number the board answers, as "SNNNNN", to the tool's F6 on connecting.
 ''' </summary>
 Module Board
@@ -46,6 +47,7 @@ Module Board
     Private Typed As String = ""
     Private ShownAt As DateTime
     Private Master As Integer
+    Private Slave As Integer
     Private ReadOnly Lock As New Object
 
     Function Main(ByVal args As String()) As Integer
@@ -62,11 +64,11 @@ Module Board
         End If
         Dim slaveName As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(ptsname(Master))
         ' The slave stays open here too, so reading the master never ends while the tool is away.
-        Dim slave As Integer = open(slaveName, O_RDWR Or O_NOCTTY)
+        Slave = open(slaveName, O_RDWR Or O_NOCTTY)
         Dim tio(255) As Byte
-        tcgetattr(slave, tio)
+        tcgetattr(Slave, tio)
         cfmakeraw(tio)
-        tcsetattr(slave, 0, tio)
+        tcsetattr(Slave, 0, tio)
         unlink(args(0))
         symlink(slaveName, args(0))
         Console.WriteLine(args(0) & " -> " & slaveName)
@@ -102,6 +104,8 @@ Module Board
             Dim rest As String = If(line.Length > word.Length, line.Substring(word.Length + 1), "")
             Dim parts As String() = rest.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             Select Case word
+                Case "include"
+                    Load(IO.Path.Combine(IO.Path.GetDirectoryName(path), parts(0)))
                 Case "serial"
                     Serial = parts(0)
                 Case "screen"

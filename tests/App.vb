@@ -118,6 +118,40 @@ Public Module App
         [Do](Sub() Form.cn.PerformClick())
         WaitFor("決定", Function() Form.btn1.Enabled AndAlso Form.cn.Text = "切断")
     End Sub
+
+    ''' <summary>
+    ''' Connects, chooses 機種 (rb1 or rb2) and 機能区分 (rb3 to rb5), clicks 決定, then the captions
+    ''' in SelectTest, and waits for the Test window.
+    ''' </summary>
+    Public Sub OpenFunction(ByVal b As BoardRun, ByVal model As String, ByVal type As String, ByVal ParamArray captions As String())
+        Connect(b)
+        [Do](Sub()
+                 CType(Form.gb2.Controls(model), RadioButton).Checked = True
+                 CType(Form.gb1.Controls(type), RadioButton).Checked = True
+                 Form.btn1.PerformClick()
+             End Sub)
+        For Each caption As String In captions
+            [Do](Sub() cSelectTest.Controls.Cast(Of Button)().First(Function(btn) btn.Text = caption).PerformClick())
+        Next
+        WaitFor("the Test window", Function() cTest.Visible)
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the Test window offers the button, then clicks it. A click that opens a MsgBox
+    ''' is answered by the caller.
+    ''' </summary>
+    Public Sub Press(ByVal caption As String, Optional ByVal seconds As Integer = 40)
+        Dim btn As Button = Nothing
+        WaitFor(caption, Function()
+                             btn = cTest.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Visible AndAlso x.Text = caption)
+                             Return btn IsNot Nothing
+                         End Function, seconds)
+        Post(Sub() btn.PerformClick())
+    End Sub
+
+    Public Sub WaitText(ByVal text As String, Optional ByVal seconds As Integer = 40)
+        WaitFor(text, Function() cTest.lbl1.Text.Contains(text), seconds)
+    End Sub
 End Module
 
 ''' <summary>

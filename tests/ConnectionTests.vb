@@ -22,7 +22,7 @@ Public Class ConnectionTests
     <Fact>
     Public Sub OcssBoardIsHP2WithoutZkipAndGoesToTheOcssMenu()
         Using b As New BoardRun("ocss")
-            ' M124> leads through the OCSS menu to its page 2, which shows until the program's next "M"
+            ' M124> leads through the OCSS menu to its page 2
             Dim seen As Boolean = False
             Dim watch As New Thread(Sub()
                                         Do Until seen

@@ -316,8 +316,9 @@ Public Class ECO
                         cMain.wait(200)
                         cMain.send(vbCr)
 
-                        ' One CountTimer is created on first use and then reset for each run.
-                        If cCountTimer Is Nothing Then
+                        ' A CountTimer closes itself at the end of its count, so a new one is made
+                        ' when the last one was closed. It is reset for each run.
+                        If cCountTimer Is Nothing OrElse cCountTimer.IsDisposed Then
                             cCountTimer = New CountTimer
                         End If
 

@@ -458,9 +458,10 @@ Public Class OIL
                             cMain.wait(200)
                             cMain.send(vbCr, 0)
 
-                            ' The count window is created once and reused. Resetting it makes each
-                            ' run start from zero.
-                            If cCountTimer Is Nothing Then cCountTimer = New CountTimer
+                            ' The count window closes itself at the end of its count, so a new one is
+                            ' made when the last one was closed. Resetting it makes each run start
+                            ' from zero.
+                            If cCountTimer Is Nothing OrElse cCountTimer.IsDisposed Then cCountTimer = New CountTimer
                             cCountTimer.TimerReset()
                             cCountTimer.Show()
 

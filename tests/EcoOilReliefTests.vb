@@ -46,6 +46,48 @@ Public Class EcoOilReliefTests
     End Sub
 
     <Fact>
+    Public Sub OilOnTheZkipBoard()
+        Using b As New BoardRun("zkip")
+            OpenFunction(b, "rb1", "rb3", "VF油圧空転防止機能確認")
+            Press("次へ")
+            Press("はい")
+            WaitFor("step 5", Function() cTest.Step1 = 5)
+            Press("はい")
+            Assert.Equal("機能確認: モータを回転させます。" & vbCrLf & "よろしいですか？", Answer(DialogResult.Yes))
+            WaitFor("step 8", Function() cTest.Step1 = 8)
+            Press("はい")
+            WaitFor("step 9", Function() cTest.Step1 = 9)
+            Press("はい")
+            Assert.Equal("ログの確認が出来ました。: 空転防止機能は正常に動作しました。", Answer())
+            WaitText("設定を元に戻しました。")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OilOnTheOcssBoard()
+        Using b As New BoardRun("ocss")
+            OpenFunction(b, "rb1", "rb3", "VF油圧空転防止機能確認")
+            Press("次へ")
+            ' the car is on the top floor (12): it is moved to the bottom floor (1)
+            Assert.StartsWith("現在", Answer(DialogResult.Yes))
+            WaitText("※ 最下階の階床は 01 です。")
+            Press("はい")
+            WaitFor("step 6", Function() cTest.Step1 = 6)
+            Assert.Equal("old:001 new:001", realtime_monitor_2)
+            Press("はい")
+            Assert.StartsWith("機能確認: モータを回転させます。", Answer(DialogResult.Yes))
+            WaitFor("タイマー", Function() cCountTimer.Visible)
+            [Do](Sub() cCountTimer.Activate())
+            Assert.Equal("WELVEREN: 5秒 経過しました。", Answer(seconds:=20))
+            Press("次へ")
+            Assert.Equal("ログ確認終了: 空転防止機能は正常に動作しました。", Answer())
+            Press("次へ")
+            WaitText("設定を元に戻しました。")
+            Assert.Equal("old:000 new:000", realtime_monitor_2)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReliefOnTheZkipBoard()
         Using b As New BoardRun("zkip")
             OpenFunction(b, "rb1", "rb3", "油圧・ECO" & vbCrLf & "リリーフバルブ動作確認")

@@ -47,7 +47,6 @@ Module Board
     Private Typed As String = ""
     Private ShownAt As DateTime
     Private Master As Integer
-    Private Slave As Integer
     Private ReadOnly Lock As New Object
 
     Function Main(ByVal args As String()) As Integer
@@ -64,11 +63,11 @@ Module Board
         End If
         Dim slaveName As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(ptsname(Master))
         ' The slave stays open here too, so reading the master never ends while the tool is away.
-        Slave = open(slaveName, O_RDWR Or O_NOCTTY)
+        Dim slave As Integer = open(slaveName, O_RDWR Or O_NOCTTY)
         Dim tio(255) As Byte
-        tcgetattr(Slave, tio)
+        tcgetattr(slave, tio)
         cfmakeraw(tio)
-        tcsetattr(Slave, 0, tio)
+        tcsetattr(slave, 0, tio)
         unlink(args(0))
         symlink(slaveName, args(0))
         Console.WriteLine(args(0) & " -> " & slaveName)

@@ -51,7 +51,7 @@ Public Class E_CLR
                     cTest.T1("解除中")
                     If cTest.MT1 Like "*SRF is cleared*" Then
                         MsgBox("ロープ伸び状態は解除されました。", 0, "ロープ伸び状態は解除されました。")
-                        cTest.Step1 = 2
+                        cTest.Step1 = 0
                         cTest.T1("")
                         cTest.B8("終了")
                     ElseIf cTest.MT2 Like "*please wait*" Then

@@ -37,6 +37,8 @@ Public Module App
         End If
         [Do](Sub()
                  For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+                     ' a MsgBox that a failed test left open
+                     If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.Cancel
                      If f Is cTest OrElse f Is cSelectTest Then f.Close()
                      If f IsNot Form Then f.Hide()
                  Next

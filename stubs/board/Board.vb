@@ -8,6 +8,8 @@
 ''' character, or CR, DEL, SP), "after N NAME" the screen shown N seconds later, and "value V" makes
 ''' it a value screen: typed digits build the new value {n}, DEL takes one back, CR stores it as
 ''' {o}. {s} shows the seconds left before "after". {NAME} shows the stored value of screen NAME.
+''' A value screen is drawn over the last one without clearing it, and its line 2 leaves column 16
+''' alone, as the controller's setting screens do.
 ''' A key a screen does not list leaves that screen showing, and is answered by drawing it again.
 ''' "include FILE" reads another screen file first, so a file can change a few of its screens.
 ''' "serial NNNN" is the number the board answers, as "SNNNNN", to the tool's F6 on connecting.
@@ -179,10 +181,11 @@ Module Board
     End Function
 
     Private Sub Draw()
-        Dim out As String = Chr(27) & "[2J" & Chr(27) & "[1;1H"
-        If Current.Lines.Count > 0 Then out &= Fill(Current.Lines(0))
-        out &= Chr(27) & "[2;1H"
-        If Current.Lines.Count > 1 Then out &= Fill(Current.Lines(1))
+        Dim inPlace As Boolean = Current.Value IsNot Nothing
+        Dim out As String = If(inPlace, "", Chr(27) & "[2J") & Chr(27) & "[1;1H"
+        Dim line1 As String = If(Current.Lines.Count > 0, Fill(Current.Lines(0)), "")
+        Dim line2 As String = If(Current.Lines.Count > 1, Fill(Current.Lines(1)), "")
+        out &= If(inPlace, line1.PadRight(16), line1) & Chr(27) & "[2;1H" & If(inPlace, line2.PadRight(15), line2)
         Send(out)
     End Sub
 

@@ -66,7 +66,7 @@ Public Class DBPandSrelay
                     cMain.send("M28")
                     cTest.Step1 = STEP_.SarchRelayMenu
                 ElseIf realtime_monitor_1 Like "*OCSS*" And realtime_monitor_1 Like "*MCSS*" Then
-                    cMain.zkipFlg = 1
+                    cMain.zkipFlg = 0
                     cMain.send("M258")
                     cTest.Step1 = STEP_.SarchRelayMenu
                 Else

@@ -517,7 +517,7 @@ Public Class Main
                 End If
                 'make SVT to restart so that the system will execute these functions 
                 'to cut-off the relay
-            ElseIf btn1.Enabled = False AndAlso ForOnetime < 1 Then
+            ElseIf zkipFlg = -1 AndAlso HardPlatform <> 1 AndAlso ForOnetime < 1 Then
                 ForOnetime += 1
                 cMain.send("M")
             End If

@@ -517,7 +517,9 @@ Public Class Main
                 End If
                 'make SVT to restart so that the system will execute these functions 
                 'to cut-off the relay
-            ElseIf zkipFlg = -1 AndAlso HardPlatform <> 1 AndAlso ForOnetime < 1 Then
+                ' Only while the board is not yet known: 決定 still disabled (which it also reads while a
+                ' MsgBox is open), and neither zkipFlg nor the GECB platform decided.
+            ElseIf zkipFlg = -1 AndAlso HardPlatform <> 1 AndAlso btn1.Enabled = False AndAlso ForOnetime < 1 Then
                 ForOnetime += 1
                 cMain.send("M")
             End If

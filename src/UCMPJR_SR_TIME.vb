@@ -201,6 +201,7 @@ Public Class UCMPJR_SR_TIME
                         cMain.send(vbCr, 0)
                         cTest.btn1.Text = ""
                         cTest.Step1 = 6
+                        cTest.Timer(True)
                 End Select
 
         End Select

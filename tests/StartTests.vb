@@ -8,43 +8,19 @@ Public Class StartTests
 
     <Fact>
     Public Sub MainWindowOpensThroughTheProgramsStart()
-        Dim here As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(here, "WELVEREN.exe") & """")
-        psi.UseShellExecute = False
-        psi.WorkingDirectory = here
-        Dim before As Integer = MainWindows()
-        Using p As Process = Process.Start(psi)
-            Try
-                Dim limit As DateTime = DateTime.Now.AddSeconds(30)
-                Do Until MainWindows() > before
-                    Assert.True(DateTime.Now < limit, "the main window did not open")
-                    Assert.False(p.HasExited, "the program ended")
-                    Thread.Sleep(200)
-                Loop
-            Finally
-                p.Kill()
-            End Try
+        Dim window As String = Nothing
+        Using p As Process = StartProgram(window)
+            p.Kill()
         End Using
     End Sub
 
     <Fact>
     Public Sub ExitEndsTheProgram()
-        Dim here As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(here, "WELVEREN.exe") & """")
-        psi.UseShellExecute = False
-        psi.WorkingDirectory = here
-        Dim before As List(Of String) = Windows()
-        Using p As Process = Process.Start(psi)
+        Dim window As String = Nothing
+        Using p As Process = StartProgram(window)
             Try
-                Dim limit As DateTime = DateTime.Now.AddSeconds(30)
-                Dim opened As List(Of String) = Windows()
-                Do Until opened.Except(before).Any()
-                    Assert.True(DateTime.Now < limit, "the main window did not open")
-                    Thread.Sleep(200)
-                    opened = Windows()
-                Loop
                 ' 終了 is the first item of the menu bar
-                Process.Start("xdotool", "windowactivate --sync " & opened.Except(before).First() & " mousemove --window " & opened.Except(before).First() & " 33 17 click 1").WaitForExit()
+                Process.Start("xdotool", "windowactivate --sync " & window & " mousemove --window " & window & " 33 17 click 1").WaitForExit()
                 Assert.True(p.WaitForExit(30000), "the program did not end")
             Finally
                 If Not p.HasExited Then p.Kill()
@@ -67,19 +43,15 @@ Public Class StartTests
         File.WriteAllBytes("WELVEREN.sn", sn)
         File.WriteAllText("WELVEREN.key", "")
         Try
+            Assert.True(AtNextStart(Function(again) again.key.Visible), "the Key menu is hidden")
             Dim shown As String = UI(Function()
-                                         Dim again As New Main()
-                                         again.Show()
-                                         Dim visible As Boolean = again.key.Visible
-                                         again.Dispose()
-                                         cMain = Form
                                          Dim k As New Key()
                                          k.Show()
                                          Dim text As String = k.lbl1.Text
                                          k.btn1.PerformClick()
-                                         Return visible & " " & text
+                                         Return text
                                      End Function)
-            Assert.Equal("True シリアルナンバー : SN1234", shown)
+            Assert.Equal("シリアルナンバー : SN1234", shown)
         Finally
             File.Delete("WELVEREN.sn")
             File.Delete("WELVEREN.key")
@@ -96,16 +68,44 @@ Public Class StartTests
                  cSetUp.btn1.PerformClick()
              End Sub)
         ' the next start of the main window
-        Dim port As String = UI(Function()
-                                    Dim again As New Main()
-                                    again.Show()
-                                    Dim name As String = again.Serial1.PortName
-                                    again.Dispose()
-                                    cMain = Form
-                                    Return name
-                                End Function)
-        Assert.Equal("/tmp/welveren-port", port)
+        Assert.Equal("/tmp/welveren-port", AtNextStart(Function(again) again.Serial1.PortName))
     End Sub
+
+    ''' <summary>
+    ''' Starts WELVEREN.exe as its users do and waits for its main window, whose id it gives back.
+    ''' </summary>
+    Private Function StartProgram(ByRef window As String) As Process
+        Dim here As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(here, "WELVEREN.exe") & """")
+        psi.UseShellExecute = False
+        psi.WorkingDirectory = here
+        Dim before As List(Of String) = Windows()
+        Dim p As Process = Process.Start(psi)
+        Dim limit As DateTime = DateTime.Now.AddSeconds(30)
+        Do Until Windows().Except(before).Any()
+            If DateTime.Now >= limit OrElse p.HasExited Then
+                If Not p.HasExited Then p.Kill()
+                Assert.True(False, "the main window did not open")
+            End If
+            Thread.Sleep(200)
+        Loop
+        window = Windows().Except(before).First()
+        Return p
+    End Function
+
+    ''' <summary>
+    ''' Main as it opens at the next start of the program; the first one stays the program's window.
+    ''' </summary>
+    Private Function AtNextStart(Of T)(ByVal read As Func(Of Main, T)) As T
+        Return UI(Function()
+                      Dim again As New Main()
+                      again.Show()
+                      Dim value As T = read(again)
+                      again.Dispose()
+                      cMain = Form
+                      Return value
+                  End Function)
+    End Function
 
     Private Function Windows() As List(Of String)
         Dim psi As New ProcessStartInfo("xdotool", "search --name TELMERIO")
@@ -113,15 +113,6 @@ Public Class StartTests
         psi.RedirectStandardOutput = True
         Using p As Process = Process.Start(psi)
             Return p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
-        End Using
-    End Function
-
-    Private Function MainWindows() As Integer
-        Dim psi As New ProcessStartInfo("xwininfo", "-root -tree")
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Using p As Process = Process.Start(psi)
-            Return p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("""TELMERIO メンテナンスツール"""))
         End Using
     End Function
 End Class

@@ -35,10 +35,10 @@ Public Module App
             Assert.True(ready.WaitOne(30000), "the main window did not open")
             Assert.True(Failure Is Nothing, "" & If(Failure Is Nothing, "", Failure.ToString()))
         End If
+        ' a MsgBox that a failed test left open
+        StopTheFunction()
         [Do](Sub()
                  For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
-                     ' a MsgBox that a failed test left open
-                     If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.Cancel
                      If f Is cTest OrElse f Is cSelectTest Then f.Close()
                      If f IsNot Form Then f.Hide()
                  Next
@@ -55,6 +55,23 @@ Public Module App
         notgotoOCSSmenu = False
         realtime_monitor_1 = ""
         realtime_monitor_2 = ""
+    End Sub
+
+    ''' <summary>
+    ''' Stops the Test window's ticks and answers the MsgBoxes left open (Cancel), until none is
+    ''' left. Mono ignores Close on a window while a MsgBox of its tick is open, and the rest of
+    ''' that tick runs only once the box is gone.
+    ''' </summary>
+    Public Sub StopTheFunction()
+        [Do](Sub() cTest.Timer(False))
+        Dim limit As DateTime = DateTime.Now.AddSeconds(30)
+        Do While UI(Function()
+                        Dim open As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+                        open.ForEach(Sub(f) f.DialogResult = DialogResult.Cancel)
+                        Return open.Count > 0
+                    End Function) AndAlso DateTime.Now < limit
+            Thread.Sleep(300)
+        Loop
     End Sub
 
     ''' <summary>
@@ -85,10 +102,17 @@ Public Module App
     Public Sub WaitFor(ByVal what As String, ByVal cond As Func(Of Boolean), Optional ByVal seconds As Integer = 40)
         Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
         Do Until UI(cond)
-            Assert.True(DateTime.Now < limit, "timed out waiting for " & what & " (display: " & realtime_monitor_1 & " / " & realtime_monitor_2 & ")")
+            Assert.True(DateTime.Now < limit, "timed out waiting for " & what & " (display: " & realtime_monitor_1 & " / " & realtime_monitor_2 & "; open: " & UI(AddressOf Boxes) & ")")
             Thread.Sleep(100)
         Loop
     End Sub
+
+    ''' <summary>
+    ''' The MsgBoxes open now, as "caption: text", for a failure's message.
+    ''' </summary>
+    Private Function Boxes() As String
+        Return String.Join(" | ", Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).Select(Function(f) f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))))
+    End Function
 
     ''' <summary>
     ''' Waits for the MsgBox the program shows, closes it with the given answer and returns its
@@ -191,6 +215,7 @@ Public Class BoardRun
     ''' answer is left open by the program until it is restarted; it is closed here instead.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        StopTheFunction()
         [Do](Sub()
                  If Form.cn.Text = "切断" Then
                      Form.cn.PerformClick()

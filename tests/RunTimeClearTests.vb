@@ -122,7 +122,7 @@ Public Class RunTimeClearTests
             OpenFunction(b, "rb2", "rb5", "ロープ伸び検出解除")
             Press("検出確認")
             Assert.Equal("ロープ伸び検出はされませんでした。: ロープ伸び状態は既に解除されています。", Answer())
-            Press("検出確認")
+            WaitFor("検出確認", Function() cTest.btn1.Visible AndAlso cTest.btn1.Text = "検出確認")
         End Using
     End Sub
 

@@ -35,7 +35,7 @@ Public Module App
             Assert.True(ready.WaitOne(30000), "the main window did not open")
             Assert.True(Failure Is Nothing, "" & If(Failure Is Nothing, "", Failure.ToString()))
         End If
-        ' a MsgBox that a failed test left open
+        ' a function and its MsgBoxes that a failed test left open
         StopTheFunction()
         [Do](Sub()
                  For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
@@ -66,7 +66,7 @@ Public Module App
         [Do](Sub() cTest.Timer(False))
         Dim limit As DateTime = DateTime.Now.AddSeconds(30)
         Do While UI(Function()
-                        Dim open As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+                        Dim open As List(Of Form) = OpenBoxes()
                         open.ForEach(Sub(f) f.DialogResult = DialogResult.Cancel)
                         Return open.Count > 0
                     End Function) AndAlso DateTime.Now < limit
@@ -108,10 +108,24 @@ Public Module App
     End Sub
 
     ''' <summary>
-    ''' The MsgBoxes open now, as "caption: text", for a failure's message.
+    ''' The MsgBoxes shown now.
+    ''' </summary>
+    Public Function OpenBoxes() As List(Of Form)
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+    End Function
+
+    ''' <summary>
+    ''' A MsgBox's caption and text as "caption: text".
+    ''' </summary>
+    Private Function BoxText(ByVal box As Form) As String
+        Return box.Text & ": " & CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+    End Function
+
+    ''' <summary>
+    ''' The MsgBoxes open now, for a failure's message.
     ''' </summary>
     Private Function Boxes() As String
-        Return String.Join(" | ", Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).Select(Function(f) f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))))
+        Return String.Join(" | ", OpenBoxes().Select(AddressOf BoxText))
     End Function
 
     ''' <summary>
@@ -121,13 +135,13 @@ Public Module App
     Public Function Answer(Optional ByVal result As DialogResult = DialogResult.OK, Optional ByVal seconds As Integer = 40) As String
         Dim box As Form = Nothing
         WaitFor("a message box", Function()
-                                     box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                                     box = OpenBoxes().FirstOrDefault()
                                      Return box IsNot Nothing
                                  End Function, seconds)
         Return UI(Function()
-                      Dim text As String = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                      Dim text As String = BoxText(box)
                       box.DialogResult = result
-                      Return box.Text & ": " & text
+                      Return text
                   End Function)
     End Function
 

@@ -112,7 +112,7 @@ Public Class RunTimeClearTests
             Assert.Equal("ロープ伸び状態が検出されました。: ロープ伸び状態が検出されました。" & vbCrLf & "解除を行います。", Answer())
             Assert.Equal("ロープ伸び状態は解除されました。: ロープ伸び状態は解除されました。", Answer())
             Thread.Sleep(2000)
-            Assert.Equal("", UI(Function() String.Join(",", Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).Select(Function(f) f.Text))))
+            Assert.Equal("", UI(Function() String.Join(",", OpenBoxes().Select(Function(f) f.Text))))
         End Using
     End Sub
 

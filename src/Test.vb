@@ -82,6 +82,7 @@ Public Class Test
         If cMain.zkipFlg = 1 AndAlso (TypeOf Job Is ECO OrElse TypeOf Job Is OIL OrElse TypeOf Job Is RELIEF) Then
             Job.Load2()
             Step1 = 1
+            TimerStop = 0
         End If
         Timer(True)
     End Sub

@@ -64,6 +64,15 @@ Public Class EcoOilReliefTests
     End Sub
 
     <Fact>
+    Public Sub OilOnAZkipBoardWithoutTheCheck()
+        Using b As New BoardRun("zkip-na")
+            OpenFunction(b, "rb1", "rb3", "VF油圧空転防止機能確認")
+            WaitText("接続されているコントローラは、この機能に対応していません。")
+            Assert.Equal({"終了"}, UI(Function() cTest.Controls.OfType(Of Button)().Where(Function(x) x.Visible).Select(Function(x) x.Text).ToArray()))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OilOnTheOcssBoard()
         Using b As New BoardRun("ocss")
             OpenFunction(b, "rb1", "rb3", "VF油圧空転防止機能確認")

@@ -75,9 +75,11 @@ Public Module App
     End Sub
 
     ''' <summary>
-    ''' Runs f on the UI thread. A MsgBox that it opens unasked fails the test instead of blocking it.
+    ''' Runs f on the UI thread. A MsgBox that it opens unasked fails the test instead of blocking it,
+    ''' and so does an exception that ended the UI thread.
     ''' </summary>
     Public Function UI(Of T)(ByVal f As Func(Of T)) As T
+        Assert.True(Failure Is Nothing, "the window's thread ended: " & If(Failure Is Nothing, "", Failure.ToString()))
         Dim r As IAsyncResult = Form.BeginInvoke(f)
         If Not r.AsyncWaitHandle.WaitOne(30000) Then
             Assert.True(False, "the window did not answer: " & Answer())
@@ -229,16 +231,19 @@ Public Class BoardRun
     ''' answer is left open by the program until it is restarted; it is closed here instead.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        StopTheFunction()
-        [Do](Sub()
-                 If Form.cn.Text = "切断" Then
-                     Form.cn.PerformClick()
-                 ElseIf Form.Serial1.IsOpen Then
-                     Form.Serial1.Close()
-                 End If
-             End Sub)
-        Proc.Kill()
-        Proc.WaitForExit()
-        File.Delete(Port)
+        Try
+            StopTheFunction()
+            [Do](Sub()
+                     If Form.cn.Text = "切断" Then
+                         Form.cn.PerformClick()
+                     ElseIf Form.Serial1.IsOpen Then
+                         Form.Serial1.Close()
+                     End If
+                 End Sub)
+        Finally
+            Proc.Kill()
+            Proc.WaitForExit()
+            File.Delete(Port)
+        End Try
     End Sub
 End Class

@@ -209,8 +209,8 @@ Public Class Main
             txt1.Text = ""
             txt2.Text = ""
             SerialClose()
-            ' Flg 255 routes the first packet of the next connection to the 6-byte branch in
-            ' AddData2.
+            ' Flg 255 routes the first packet of the next connection to the branch in AddData2
+            ' that skips it.
             Flg = 255
         End If
     End Sub
@@ -407,7 +407,7 @@ Public Class Main
                     If MsgBox(ex.Message, MsgBoxStyle.YesNo, ex.Source) = MsgBoxResult.Yes Then
                         SerialClose()
                         SerialOpen()
-                        send(data_s)
+                        send(data)
                     Else
                         SerialClose()
                     End If
@@ -789,9 +789,9 @@ Public Class Main
                 If Flg = 255 And line = 6 Then
                     s_buf = Chr(strbyte(int_count1)) + Chr(strbyte(int_count1 + 1)) + Chr(strbyte(int_count1 + 2)) +
                             Chr(strbyte(int_count1 + 3)) + Chr(strbyte(int_count1 + 4)) + Chr(strbyte(int_count1 + 5))
-                    Flg = 0
-                    'それ以外の場合、何もせず終了＝そのまま無視し、次のデータを待つ
                 End If
+                '6バイト以外の受信データも読み飛ばし、次のデータから解析する
+                Flg = 0
                 Exit Sub
             End If
 
@@ -959,7 +959,7 @@ Public Class Main
         If JobName = "" And (tx Like "*EE=*") Then
         tx = Str_R(tx, 13)
         tx = Trim(tx)
-        JobName = Str_L(tx, InStr(tx, " ") - 1)
+        JobName = Str_L(tx, InStr(tx & " ", " ") - 1)
         End If
 
         If rb1.Checked = True Then

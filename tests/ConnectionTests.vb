@@ -69,6 +69,13 @@ Public Class ConnectionTests
             [Do](Sub() Form.cn.PerformClick())
             WaitFor("決定", Function() Form.btn1.Enabled AndAlso Form.zkipFlg = 1)
         End Using
+        ' a board that answers F6 with "SN" alone: the first packet after 切断 is skipped all the same
+        Using b As New BoardRun("zkip-nosn")
+            Connect(b)
+            [Do](Sub() Form.cn.PerformClick())
+            [Do](Sub() Form.cn.PerformClick())
+            WaitFor("決定", Function() Form.btn1.Enabled AndAlso Form.zkipFlg = 1)
+        End Using
     End Sub
 
     <Fact>

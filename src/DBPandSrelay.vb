@@ -65,10 +65,12 @@ Public Class DBPandSrelay
                     cMain.zkipFlg = 1
                     cMain.send("M28")
                     cTest.Step1 = STEP_.SarchRelayMenu
+                    retryTime = 0
                 ElseIf realtime_monitor_1 Like "*OCSS*" And realtime_monitor_1 Like "*MCSS*" Then
                     cMain.zkipFlg = 0
                     cMain.send("M258")
                     cTest.Step1 = STEP_.SarchRelayMenu
+                    retryTime = 0
                 Else
                     cTest.Wait_Text()
                     cMain.send("M")
@@ -115,9 +117,10 @@ Public Class DBPandSrelay
                 Dim tmpStr As String = ""
                 tmpStr = Trim(realtime_monitor_2)
                 ' Split on a single space, so a double space gives an empty token. "12  15" splits
-                ' into "12", "" and "15". Tokens 0, 2 and 4 are read below, so fewer than five
-                ' tokens throws IndexOutOfRangeException.
+                ' into "12", "" and "15". Tokens 0, 2 and 4 are read below; a shorter line is
+                ' extended to five tokens, and the missing ones show empty.
                 time = tmpStr.Split(" "c)
+                If time.Length < 5 Then ReDim Preserve time(4)
 
                 If junction_Flg = 1 Then
                     cTest.initialize_all()

@@ -122,6 +122,15 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub RelaysWithOneRunOnRecord()
+        Using b As New BoardRun("zkip-new")
+            OpenFunction(b, "rb2", "rb3", "コントローラ関連", "DBP・セーフティリレーoff時間")
+            Press("DBPリレー")
+            WaitText("最新　[ms]：012" & vbCrLf & "前回　[ms]：" & vbCrLf & "前々回[ms]：")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RelaysOnABoardWithoutTheMenu()
         Using b As New BoardRun("gecb")
             OpenFunction(b, "rb2", "rb3", "コントローラ関連", "DBP・セーフティリレーoff時間")

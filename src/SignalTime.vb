@@ -57,7 +57,8 @@ Public Class SignalTime
 #Region "タイマー"
     Public Sub Tick()
         ' Counts the ticks spent in step 2 without finding the menu. It is static, so it carries
-        ' over between loads and is reset to 0 only when the menu is found.
+        ' over between ticks of this instance (each load of the screen makes a new one) and is
+        ' reset to 0 only when the menu is found.
         Static NCounter As Integer = 0
 
 
@@ -278,10 +279,10 @@ Public Class SignalTime
 
                         ' Takes the 4 characters that start 4 past "BS1". For example, "BS1=1234"
                         ' gives "1234". If "BS1" is absent, IndexOf returns -1 and the read starts
-                        ' at index 3. If the line is too short, Substring throws.
-                        tmp1 = tmp.Substring(tmp.IndexOf("BS1") + 4, 4)
+                        ' at index 3. Mid gives fewer characters, or none, if the line is too short.
+                        tmp1 = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
 
-                        tmp2 = tmp.Substring(tmp.IndexOf("BS2") + 4, 4)
+                        tmp2 = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
 
                         ''BS1
                         sigtime.bs.from_CLBoff_to_bs1off = tmp1
@@ -304,9 +305,9 @@ Public Class SignalTime
                         Dim tmp2 As String           'そのままだとカットできないので置き換え
                         tmp = realtime_monitor_2 '"......BS1 = 1234....BS2 = 5678.."
 
-                        tmp1 = tmp.Substring(tmp.IndexOf("BS1") + 4, 4)
+                        tmp1 = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
 
-                        tmp2 = tmp.Substring(tmp.IndexOf("BS2") + 4, 4)
+                        tmp2 = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
 
                         ''BS1
                         sigtime.bs.from_LBoff_to_BS1off = tmp1

@@ -97,6 +97,17 @@ Public Class ControllerTests
     End Sub
 
     <Fact>
+    Public Sub SignalTimeWithoutReadings()
+        Using b As New BoardRun("zkip-new")
+            OpenFunction(b, "rb2", "rb3", "コントローラ関連", "信号動作時間確認")
+            Press("LBoff-BSoff")
+            WaitText("LB relay off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & vbCrLf & "BS2 : ")
+            Press("次ページへ")
+            WaitText("LB command off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & vbCrLf & "BS2 : ")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SignalTimeOnABoardWithoutOcss()
         Using b As New BoardRun("gecb")
             OpenFunction(b, "rb2", "rb3", "コントローラ関連", "信号動作時間確認")

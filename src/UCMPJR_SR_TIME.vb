@@ -98,9 +98,10 @@ Public Class UCMPJR_SR_TIME
                     cTest.initialize_all()
                     cTest.Change_lbl1_Range(9, 12, 286, 619)
                     cTest.L1("エレベータをインスペクションモードにするため、" + vbNewLine + "インスペクションスイッチをONにして下さい。")
-                    ' The button is cleared and Step1 stays 4.
+                    ' The button is cleared and Step1 stays 4. Polling goes on, so the step moves on
+                    ' once the board shows RESPONSE TEST.
                     cTest.B1("")
-                    cTest.Timer(False)
+                    cTest.Timer(True)
                 Else
                     cTest.Wait_Text()
                     c1 += 1

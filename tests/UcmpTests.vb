@@ -58,6 +58,9 @@ Public Class UcmpTests
             OpenFunction(b, "rb2", "rb3", "UCMP関連", "SR1,SR2コンタクタ動作時間")
             Press("次へ")
             WaitText("インスペクションスイッチをONにして下さい。")
+            ' the switch is turned on: the board shows RESPONSE TEST
+            Press("実行")
+            WaitText("SR1　OFF時間　0123 [ms]")
         End Using
     End Sub
 

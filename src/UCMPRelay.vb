@@ -197,6 +197,7 @@ Public Class UCMPRelay
 
                     If retry_count > 10 Then
                         cTest.Step1 = STEP_.GoToInitialMenu
+                        retry_count = 0
                     End If
 
                 End If

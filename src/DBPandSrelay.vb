@@ -83,19 +83,19 @@ Public Class DBPandSrelay
                 ' The "DBP off" and "S  off" entries sit side by side. ">" moves from DBP to S and
                 ' "<" moves back, until the entry for junction_Flg is showing.
                 If realtime_monitor_1 Like "*DBP off*" Then
-                    If junction_Flg = 1 Then
+                    If junction_Flg = relay.DBP Then
                         cTest.initialize_all()
                         cTest.lbl1.BringToFront()
                         cTest.Change_lbl1_Range(9, 12, 286, 619)
 
                         cTest.Step1 = STEP_.ShowRelayData
-                    ElseIf junction_Flg = 2 Then
+                    ElseIf junction_Flg = relay.Safty Then
                         cMain.send(">")
                     End If
                 ElseIf realtime_monitor_1 Like "*S  off*" Then
-                    If junction_Flg = 1 Then
+                    If junction_Flg = relay.DBP Then
                         cMain.send("<")
-                    ElseIf junction_Flg = 2 Then
+                    ElseIf junction_Flg = relay.Safty Then
                         cTest.initialize_all()
                         cTest.lbl1.BringToFront()
                         cTest.Change_lbl1_Range(9, 12, 286, 619)
@@ -122,7 +122,7 @@ Public Class DBPandSrelay
                 time = tmpStr.Split(" "c)
                 If time.Length < 5 Then ReDim Preserve time(4)
 
-                If junction_Flg = 1 Then
+                If junction_Flg = relay.DBP Then
                     cTest.initialize_all()
                     cTest.lbl1.BringToFront()
                     cTest.Change_lbl1_Range(9, 12, 286, 619)
@@ -131,7 +131,7 @@ Public Class DBPandSrelay
                              vbCrLf & vbCrLf & "DBP offまでの時間" & vbCrLf & "最新　[ms]：" & time(0) & vbCrLf & "前回　[ms]：" & time(2) & vbCrLf & "前々回[ms]：" & time(4))
                     cTest.B1("DBPリレーテスト")
                     cTest.B2("Sリレーのデータを表示")
-                ElseIf junction_Flg = 2 Then
+                ElseIf junction_Flg = relay.Safty Then
                     cTest.lbl1.BringToFront()
                     cTest.Change_lbl1_Range(9, 12, 286, 619)
                     cTest.L1("ノーマル運転で走行させ、走行中にミッションキーでドアを開け" & vbCrLf & "非常停止させて下さい。" & vbCrLf & vbCrLf & "セーフティリレー offまでの時間" & vbCrLf & _

@@ -30,12 +30,12 @@ Public Class E_CLR
                     ' In Like, "?" matches exactly one character, so this needs at least one
                     ' character after "Clear SRF ".
                     If cTest.MT1 Like "*Clear SRF ?*" Then
-                        MsgBox("ロープ伸び状態が検出されました。" & vbCrLf & "解除を行います。", 64, "ロープ伸び状態が検出されました。")
+                        MsgBox("ロープ伸び状態が検出されました。" & vbCrLf & "解除を行います。", MsgBoxStyle.Information, "ロープ伸び状態が検出されました。")
                         cMain.send(vbCr)
                         cTest.Step1 = 3
                         cMain.wait(200)
                     ElseIf cTest.MT1 Like "*SRF is cleared*" Then
-                        MsgBox("ロープ伸び状態は既に解除されています。", 0, "ロープ伸び検出はされませんでした。")
+                        MsgBox("ロープ伸び状態は既に解除されています。", MsgBoxStyle.OkOnly, "ロープ伸び検出はされませんでした。")
                         cTest.Step1 = 0
 
                         ' Load_S sets Step1 to 1 and sends the menu again, so the screen returns
@@ -50,7 +50,7 @@ Public Class E_CLR
                 Case 3
                     cTest.T1("解除中")
                     If cTest.MT1 Like "*SRF is cleared*" Then
-                        MsgBox("ロープ伸び状態は解除されました。", 0, "ロープ伸び状態は解除されました。")
+                        MsgBox("ロープ伸び状態は解除されました。", MsgBoxStyle.OkOnly, "ロープ伸び状態は解除されました。")
                         cTest.Step1 = 0
                         cTest.T1("")
                         cTest.B8("終了")
@@ -77,7 +77,7 @@ Public Class E_CLR
             ' unsupported.
             If cTest.MT1 Like "*SRF*" Then
                 If cTest.MT1 Like "*Clear*" Then
-                    MsgBox("ロープ伸び状態が検出されました。" & vbCrLf & "解除を行います。", 64, "ロープ伸び状態が検出されました。")
+                    MsgBox("ロープ伸び状態が検出されました。" & vbCrLf & "解除を行います。", MsgBoxStyle.Information, "ロープ伸び状態が検出されました。")
                     cMain.send(vbCr)
                     cTest.Step1 = 3
                     cMain.wait(200)
@@ -86,10 +86,10 @@ Public Class E_CLR
                     ' the clear just finished.
                     If cTest.Step1 = 2 Then
                         cTest.Step1 = 0
-                        MsgBox("ロープ伸び状態は既に解除されています。", 0, "ロープ伸び検出はされませんでした。")
+                        MsgBox("ロープ伸び状態は既に解除されています。", MsgBoxStyle.OkOnly, "ロープ伸び検出はされませんでした。")
                     ElseIf cTest.Step1 = 3 Then
                         cTest.Step1 = 0
-                        MsgBox("ロープ伸び状態は解除されました。", 0, "ロープ伸び状態は解除されました。")
+                        MsgBox("ロープ伸び状態は解除されました。", MsgBoxStyle.OkOnly, "ロープ伸び状態は解除されました。")
                     End If
                     cTest.T1("")
                 ElseIf cTest.MT1 Like "*Erasing*" Then
@@ -99,7 +99,7 @@ Public Class E_CLR
                 cTest.TimerStop = 1
 
                 cTest.Step1 = 0
-                MsgBox("このマシンは、ロープ伸び検出解除機能に対応しておりません。" & vbCrLf & "ソフトウェアバージョンの確認をしてください。", 0, "ロープ伸び検出解除機能が確認されませんでした。")
+                MsgBox("このマシンは、ロープ伸び検出解除機能に対応しておりません。" & vbCrLf & "ソフトウェアバージョンの確認をしてください。", MsgBoxStyle.OkOnly, "ロープ伸び検出解除機能が確認されませんでした。")
             End If
         End If
     End Sub

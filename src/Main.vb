@@ -475,7 +475,7 @@ Public Class Main
         '-----------------------------------
         'ZKIP 未:=-1 ない:=0 ある:=1
         If (zkipFlg = -1) AndAlso (ve.IndexOf("OCSS") >= 0) AndAlso (ve.IndexOf("MCSS") >= 0) Then
-                HardPlatform = 2        'HP2
+                HardPlatform = HARD_PLTFORM.MCS        'HP2
 
                 If onePass <= 1 Then
                     System.Threading.Thread.Sleep(100)
@@ -502,7 +502,7 @@ Public Class Main
                 cn.Enabled = True
                 btn1.Enabled = True
                 zkipFlg = -1
-                HardPlatform = 1        'HP1
+                HardPlatform = HARD_PLTFORM.ACD        'HP1
             ElseIf (ve.IndexOf("UCMPS") >= 0) Then
                 'check if normal unit
                 If onePass <= 1 Then
@@ -519,7 +519,7 @@ Public Class Main
                 'to cut-off the relay
                 ' Only while the board is not yet known: 決定 still disabled (which it also reads while a
                 ' MsgBox is open), and neither zkipFlg nor the GECB platform decided.
-            ElseIf zkipFlg = -1 AndAlso HardPlatform <> 1 AndAlso btn1.Enabled = False AndAlso ForOnetime < 1 Then
+            ElseIf zkipFlg = -1 AndAlso HardPlatform <> HARD_PLTFORM.ACD AndAlso btn1.Enabled = False AndAlso ForOnetime < 1 Then
                 ForOnetime += 1
                 cMain.send("M")
             End If
@@ -1190,7 +1190,7 @@ Public Class Main
                 ' Static, so "1M" is sent only the first time "1:UCMP" is seen in this run.
                 Static UNIT_TYPE_ACTIVATED As Integer = 0
                 btn1.Enabled = True
-                ConnectedBoard = 2
+                ConnectedBoard = ConnectedBoard_UCMP
                 If realtime_monitor_1 Like "*1:UCMP*" AndAlso UNIT_TYPE_ACTIVATED = 0 Then
                     send("1M")  'get rid of the unknown UMCP state
                     UNIT_TYPE_ACTIVATED = UNIT_TYPE_ACTIVATED + 1
@@ -1203,20 +1203,20 @@ Public Class Main
                     autojudged_unittype = 1
                 End If
             Else
-                ConnectedBoard = 1
+                ConnectedBoard = ConnectedBoard_OCSS
             End If
         Else
             'automatically make Unit Type change if realtimemonitor2 detects UCMP
             If realtime_monitor_2 Like "*UCMP =8*" OrElse (realtime_monitor_1 Like "*MONITOR=1*" AndAlso realtime_monitor_1 Like "*TEST*") Then
                 btn1.Enabled = True
                 autojudged_unittype = 2
-                ConnectedBoard = 2
+                ConnectedBoard = ConnectedBoard_UCMP
             ElseIf realtime_monitor_2 Like "*UCMP =D*" OrElse (realtime_monitor_1 Like "*MONITOR=1*" AndAlso realtime_monitor_1 Like "*LOG*") Then
                 btn1.Enabled = True
                 autojudged_unittype = 1
-                ConnectedBoard = 2
+                ConnectedBoard = ConnectedBoard_UCMP
             Else
-                ConnectedBoard = 1
+                ConnectedBoard = ConnectedBoard_OCSS
             End If
         End If
 

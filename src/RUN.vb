@@ -85,9 +85,9 @@ Public Class RUN
 
         Select Case SendTxt
             Case "稼動状況表示"
-                ' The counters menu entry differs by platform. HardPlatform 1 needs M216 plus two
+                ' The counters menu entry differs by platform. ACD (HP1) needs M216 plus two
                 ' page-forwards, and other platforms use M226.
-                If HardPlatform = 1 Then
+                If HardPlatform = HARD_PLTFORM.ACD Then
                     Call cMain.send("M216", 0)
                     Call cMain.send(">", 0)
                     Call cMain.send(">", 0)
@@ -107,9 +107,9 @@ Public Class RUN
                     End If
                 Else
                     If MsgBox("クリアしますか？", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        ' On HardPlatform 1 a carriage return alone confirms the clear. Other
+                        ' On ACD (HP1) a carriage return alone confirms the clear. Other
                         ' platforms need "f" first.
-                        If HardPlatform = 1 Then
+                        If HardPlatform = HARD_PLTFORM.ACD Then
                             Call cMain.send(vbCr, 0)
                         Else
                             Call cMain.send("f", 0)

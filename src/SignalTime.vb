@@ -69,7 +69,7 @@ Public Class SignalTime
             cTest.initialize_all()
             cTest.Step1 = 0
             cTest.T1("この機能は接続されている基板には対応していません。")
-            cTest.Change_txt1_FontSize(12, Label.Halign.center)
+            cTest.Change_txt1_FontSize(12, HorizontalAlignment.Center)
             cTest.Timer(False)
             Exit Sub
         End If
@@ -167,7 +167,7 @@ Public Class SignalTime
                             ' below pairs with step 1, where the LB-relay line is parsed.
                             cMain.send("b", 0)
                             cTest.lbl1.BringToFront()
-                            cTest.Change_lbl1_Range(Label.Halign.left, 12, 286, 619)
+                            cTest.Change_lbl1_Range(1, 12, 286, 619)
                             cTest.B1("機能選択画面へ")
                             cTest.B4("前ページへ")
                             cTest.Step1 = 4
@@ -180,7 +180,7 @@ Public Class SignalTime
                         Case functionList.LBoff_BSoff
                             cMain.send("a", 0)
                             cTest.lbl1.BringToFront()
-                            cTest.Change_lbl1_Range(Label.Halign.left, 12, 286, 619)
+                            cTest.Change_lbl1_Range(1, 12, 286, 619)
                             cTest.B1("機能選択画面へ")
                             cTest.B4("次ページへ")
                             cTest.Step1 = 4
@@ -200,8 +200,8 @@ Public Class SignalTime
                         cTest.initialize_all()
 
                         cTest.lbl1.BringToFront()
-                        cTest.Change_lbl1_Range(Label.Halign.left, 12, 286, 619)
-                        cTest.Change_lbl1_FontSize(18, Label.Halign.left)
+                        cTest.Change_lbl1_Range(1, 12, 286, 619)
+                        cTest.Change_lbl1_FontSize(18, ContentAlignment.TopLeft)
 
                         cTest.B1("機能選択画面へ")
                         cTest.B4("次ページへ")

@@ -124,8 +124,8 @@ Public Class UCMPJR_SR_TIME
                     ' 15. A non-numeric pair throws InvalidCastException when stored in the
                     ' Integer.
                     nokori = Left(Right(realtime_monitor_2, 3), 2)
-                    cTest.Change_txt1_FontSize(12, 2)
-                    cTest.Change_txt2_FontSize(12, 2)
+                    cTest.Change_txt1_FontSize(12, HorizontalAlignment.Center)
+                    cTest.Change_txt2_FontSize(12, HorizontalAlignment.Center)
                     cTest.T1("テスト中")
                     cTest.T2("残り時間　" & nokori & " s")
                 ElseIf realtime_monitor_1 Like "*1ON*" Then
@@ -139,7 +139,7 @@ Public Class UCMPJR_SR_TIME
 
                     cTest.T1("")
                     cTest.T2("")
-                    cTest.Change_lbl1_FontSize(12, 32)
+                    cTest.Change_lbl1_FontSize(12, ContentAlignment.MiddleCenter)
                     cTest.L1("SR1　OFF時間　" & sr1 & " [ms]" & vbNewLine & _
                              "SR2　OFF時間　" & sr2 & " [ms]")
                     cTest.Step1 = 7

@@ -25,9 +25,6 @@ Public Class UCMPRelay
         Ucmp_UcmRelayOffTimeMonitor = 7
         Ucmp_ExecuteUcmRelayOff = 8
     End Enum
-    ''' <summary>
-    ''' The positive values equal the numeric Case labels in Tick, so renumbering must change both.
-    ''' </summary>
     Private Enum STEP_
         Error_UnavailableUcmRelayTest = -2
         Error_TimeOut = -1
@@ -52,14 +49,14 @@ Public Class UCMPRelay
         retry_count = 0
         Call cTest.Timer(True)
         notgotoOCSSmenu = True
-        cTest.Step1 = 1
+        cTest.Step1 = STEP_.GoToInitialMenu
     End Sub
 #End Region
 
 #Region "ModuleのTickイベント"
     Public Sub Tick()
         Select Case cTest.Step1 'メニュー選択中かメニューの階層かの判断と、メニューの初期操作を行う
-            Case 1
+            Case STEP_.GoToInitialMenu
                 Call cTest.Wait_Text()
 
                 If realtime_monitor_1 Like "*MCSS*" OrElse realtime_monitor_2 Like "*MCSS*" Then
@@ -71,14 +68,14 @@ Public Class UCMPRelay
 
                         'Drive menu
                         cMain.send("8", 0) '<KEY 8 >
-                        cTest.Step1 = 3
+                        cTest.Step1 = STEP_.GoToUcmpMenu
                         Exit Sub
 
                     ElseIf realtime_monitor_2 Like "*MCSS*" Then
                         'CGAL master board
 
                         cMain.zkipFlg = 1
-                        cTest.Step1 = 2
+                        cTest.Step1 = STEP_.HitPasswordForUcmp
                         Exit Sub
 
                     Else
@@ -104,7 +101,7 @@ Public Class UCMPRelay
                             'G2P
                             'Drive menu
                             cMain.send("3", 0) '<KEY 3 >
-                            cTest.Step1 = 3
+                            cTest.Step1 = STEP_.GoToUcmpMenu
                             Exit Sub
                         End If
                     End If
@@ -123,7 +120,7 @@ Public Class UCMPRelay
                 End If
 
 
-            Case 2
+            Case STEP_.HitPasswordForUcmp
                 Call cTest.Wait_Text()
                 ' This step acts only on MCS with zkipFlg 1. Otherwise it waits without counting
                 ' retries.
@@ -148,7 +145,7 @@ Public Class UCMPRelay
                                 'Drive menu
                                 cMain.send("8", 0) '<KEY 8 >
                                 'Drive menu
-                                cTest.Step1 = 3
+                                cTest.Step1 = STEP_.GoToUcmpMenu
                                 ' Cleared so step 3 gets its own retry budget.
                                 retry_count = 0
 
@@ -163,7 +160,7 @@ Public Class UCMPRelay
                                         retry_count += 1
                                         'Cafe mode <KEY M > 
                                         cMain.send("M", 0)
-                                        cTest.Step1 = 1
+                                        cTest.Step1 = STEP_.GoToInitialMenu
                                     End If
 
                                 Else
@@ -174,7 +171,7 @@ Public Class UCMPRelay
                     End If
                 End If
 
-            Case 3
+            Case STEP_.GoToUcmpMenu
                 Call cTest.Wait_Text()
 
                 ' Clearing the label lets step 4 write the description once.
@@ -202,7 +199,7 @@ Public Class UCMPRelay
 
                 End If
 
-            Case 4
+            Case STEP_.ShowTestDiscription
 
                 ' Written only when empty, so the text is not reset every tick. This step is left
                 ' only through the 表示 button.
@@ -218,7 +215,7 @@ Public Class UCMPRelay
                 End If
 
 
-            Case 5
+            Case STEP_.GoToUcmRelayOffTimeMenu
                 Call cTest.Wait_Text()
                 If IsInitialMenuOfUcmp() Then
                     ' From the UCMP top menu, key 16 pages toward the screen showing UCM off T.
@@ -239,7 +236,7 @@ Public Class UCMPRelay
 
                 End If
 
-            Case 6
+            Case STEP_.PrepardToOffUcmRelay
                 ' While UCM off T shows, the readings are reparsed and the label rebuilt on every
                 ' tick. The step is left only through the UCMリレーテスト button.
                 If realtime_monitor_1 Like "*UCM off T*" Then
@@ -264,7 +261,7 @@ Public Class UCMPRelay
                 ' Reset on every tick so step 7 always starts from 0.
                 retry_count = 0
 
-            Case 7
+            Case STEP_.ExecuteUcmRelayOff
                 ' Toggles the text each tick so it blinks while the test runs.
                 Call Executing_Text()
 

@@ -7,8 +7,8 @@ Public Class NTSD
         If cMain.zkipFlg = 1 Then
             cTest.Step1 = 1
             cTest.B1("次へ")
-            cTest.L1("リミット(強制停止)スイッチが正常動作することを確認するための機能です。" & Chr(13) & Chr(10) & _
-                     "テストモードで端末階に向かって通常減速させずに走行させ、" & Chr(13) & Chr(10) & _
+            cTest.L1("リミット(強制停止)スイッチが正常動作することを確認するための機能です。" & vbCrLf & _
+                     "テストモードで端末階に向かって通常減速させずに走行させ、" & vbCrLf & _
                      "リミット(強制停止)スイッチが動作することを確認します。")
             cMain.send("M26")
         Else
@@ -72,15 +72,15 @@ Public Class NTSD
                         cTest.B2("上部リミット確認")
                         cTest.B8("終了")
                         cMain.wait(300)
-                        cTest.L1("下部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                                 "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & Chr(13) & Chr(10) & _
-                                 "移動してから「下部リミット確認」を押してください。" & Chr(13) & Chr(10) & _
-                                 " " & Chr(13) & Chr(10) & _
-                                 "上部部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                                 "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & Chr(13) & Chr(10) & _
+                        cTest.L1("下部リミットの確認をする場合" & vbCrLf & _
+                                 "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & vbCrLf & _
+                                 "移動してから「下部リミット確認」を押してください。" & vbCrLf & _
+                                 " " & vbCrLf & _
+                                 "上部部リミットの確認をする場合" & vbCrLf & _
+                                 "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & vbCrLf & _
                                  "移動してから「上部リミット確認」を押してください。")
                     ElseIf cTest.MT1 Like "*aborted*" Then
-                        MsgBox("動作は正常ではありません。" & Chr(13) & Chr(10) & _
+                        MsgBox("動作は正常ではありません。" & vbCrLf & _
                                "設定の確認をしてください。", , "ログの確認はできませんでした。")
                         cTest.Step1 = 1
                         cMain.send("M26")
@@ -90,12 +90,12 @@ Public Class NTSD
                         cTest.B2("上部リミット確認")
                         cTest.B8("終了")
                         cMain.wait(300)
-                        cTest.L1("下部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                                 "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & Chr(13) & Chr(10) & _
-                                 "移動してから「下部リミット確認」を押してください。" & Chr(13) & Chr(10) & _
-                                 " " & Chr(13) & Chr(10) & _
-                                 "上部部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                                 "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & Chr(13) & Chr(10) & _
+                        cTest.L1("下部リミットの確認をする場合" & vbCrLf & _
+                                 "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & vbCrLf & _
+                                 "移動してから「下部リミット確認」を押してください。" & vbCrLf & _
+                                 " " & vbCrLf & _
+                                 "上部部リミットの確認をする場合" & vbCrLf & _
+                                 "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & vbCrLf & _
                                  "移動してから「上部リミット確認」を押してください。")
                     Else
                         CarP_S = cMain.Str_R(cTest.MT1, 8)
@@ -134,8 +134,8 @@ Public Class NTSD
                     cTest.B1("次へ")
                     cTest.T1("")
                     cTest.T2("")
-                    cTest.L1("リミット(強制停止)スイッチが正常動作することを確認するための機能です。" & Chr(13) & Chr(10) & _
-                             "テストモードで端末階に向かって通常減速させずに走行させ、リミット(強制停止)スイッチが動作することを確認します。" & Chr(13) & Chr(10) & _
+                    cTest.L1("リミット(強制停止)スイッチが正常動作することを確認するための機能です。" & vbCrLf & _
+                             "テストモードで端末階に向かって通常減速させずに走行させ、リミット(強制停止)スイッチが動作することを確認します。" & vbCrLf & _
                              "「次へ」を押してください。")
                 Else
                     cMain.send(">")
@@ -162,7 +162,7 @@ Public Class NTSD
                     cTest.L1("設定の変更中です。")
                 Else
                     '上方向にいるのなら最下階までいかせてみる
-                    cTest.L1("かごを最下階に走行させます。" & Chr(13) & Chr(10) & _
+                    cTest.L1("かごを最下階に走行させます。" & vbCrLf & _
                              "「次へ」を押してください。")
                     cTest.B1("次へ")
                 End If
@@ -201,7 +201,7 @@ Public Class NTSD
                             '指定の階に停止していないのなら最上階に行くまで「<」送る
                             cMain.send(cTest.SetUpTxt(0))
                             cMain.wait(200)
-                            cMain.send(Chr(13))
+                            cMain.send(vbCr)
                             cMain.wait(200)
                         Else
                             cMain.send("M216b")
@@ -222,7 +222,7 @@ Public Class NTSD
                     cTest.T1(cTest.Buf.Replace("1LS=", "1LS学習値 = "))
                     cTest.Buf = cMain.Str_R(cTest.MT2, cTest.MT2.Length - InStr(cTest.MT2, " ")) & "mm"
                     cTest.T2(cTest.Buf.Replace("2=", "2LS学習値 = "))
-                    cTest.L1("1LSと2LSの学習値が設計値±400mmの範囲であることを確認した上で「次へ」を押してください。" & Chr(13) & Chr(10) & _
+                    cTest.L1("1LSと2LSの学習値が設計値±400mmの範囲であることを確認した上で「次へ」を押してください。" & vbCrLf & _
                              "「設計値 参照」を押すと、定格速度毎の1LS/2LS設計値を表示します。")
                     cMain.send("M225")
                     cTest.B1("次へ")
@@ -239,7 +239,7 @@ Public Class NTSD
                     ' While the line still shows "enab" it is answered with CR. Only after that is
                     ' Y sent and the step advanced.
                     If cTest.MT2 Like "*enab*" Then
-                        cMain.send(Chr(13))
+                        cMain.send(vbCr)
                         cMain.wait(200)
 
                     Else
@@ -250,7 +250,7 @@ Public Class NTSD
 
                 ElseIf cTest.MT1.ToString Like "*first*" Then
                     '機能にないエレべ
-                    cTest.L1("このエレベータは" & Chr(13) & Chr(10) & _
+                    cTest.L1("このエレベータは" & vbCrLf & _
                              "リミット(強制停止)スイッチ機能確認には対応していません")
                     cTest.B8("終了")
                 Else
@@ -274,7 +274,7 @@ Public Class NTSD
                     ' Step 16 is the common exit for the failed paths here. It leads to step 17,
                     ' which writes back the saved velocity.
                     cTest.Step1 = 16
-                    cTest.L1("終了後、エレベーターが正常状態に復帰してから再度試みてください。" & Chr(13) & Chr(10) & _
+                    cTest.L1("終了後、エレベーターが正常状態に復帰してから再度試みてください。" & vbCrLf & _
                              "「次へ」を押してください。")
 
                 End If
@@ -316,7 +316,7 @@ Public Class NTSD
                 If cTest.MT2 Like "*2803*" Then
                     MsgBox("リミット(強制停止)スイッチ機能は正常に動作しています。", , "ログの確認ができました。")
                     If cTest.Step1 = 10 Then
-                        cMain.send(Chr(13))
+                        cMain.send(vbCr)
                         cMain.wait(200)
                         cMain.send("M225")
 
@@ -332,7 +332,7 @@ Public Class NTSD
                         cTest.B1("")
                         cTest.B2("")
                         cHelp.Hide()
-                        MsgBox("動作は正常ではありません。" & Chr(13) & Chr(10) & _
+                        MsgBox("動作は正常ではありません。" & vbCrLf & _
                                "設定の確認をしてください。", MsgBoxStyle.Critical, "ログの確認は出来ませんでした。")
                         cTest.Step1 = 16
                     End If
@@ -342,10 +342,10 @@ Public Class NTSD
             Case 11
                 If cTest.MT1 Like "*Press ENTER to*" Then
                     cTest.B1("次へ")
-                    cTest.L1("上方向の機能確認は終わりました。" & Chr(13) & Chr(10) & _
-                             "次に下方向の機能確認を行います。" & Chr(13) & Chr(10) & _
-                             Chr(13) & Chr(10) & _
-                             "※かごが最下階にある場合は最下階以外に移動させてから" & Chr(13) & Chr(10) & _
+                    cTest.L1("上方向の機能確認は終わりました。" & vbCrLf & _
+                             "次に下方向の機能確認を行います。" & vbCrLf & _
+                             vbCrLf & _
+                             "※かごが最下階にある場合は最下階以外に移動させてから" & vbCrLf & _
                              "「次へ」を押してください。")
                 ElseIf cTest.MT1 Like "*Car must be IDLE*" Then
 
@@ -357,7 +357,7 @@ Public Class NTSD
                 cTest.B2("")
 
                 cHelp.Hide()
-                cTest.L1("設定を元の値に戻します。" & Chr(13) & Chr(10) & _
+                cTest.L1("設定を元の値に戻します。" & vbCrLf & _
                          "「次へ」を押してください。")
 
 
@@ -373,7 +373,7 @@ Public Class NTSD
 
                             cMain.send(cTest.SetUpTxt(1))
                             cMain.wait(200)
-                            cMain.send(Chr(13))
+                            cMain.send(vbCr)
                             cMain.wait(200)
                         Else
                             cTest.Step1 += 1
@@ -387,7 +387,7 @@ Public Class NTSD
             Case 18 'おしまい
                 cTest.T1("")
                 cTest.T2("")
-                cTest.L1("リミット(強制停止)スイッチ機能確認を終了します。" & Chr(13) & Chr(10) & _
+                cTest.L1("リミット(強制停止)スイッチ機能確認を終了します。" & vbCrLf & _
                          "お疲れ様でした。")
 
                 cTest.B8("終了")
@@ -410,7 +410,7 @@ Public Class NTSD
                     cTest.B2("")
                     cTest.B8("")
                     cMain.send(">")
-                    cMain.send(Chr(13))
+                    cMain.send(vbCr)
 
                 Else
                     cTest.B1("")
@@ -419,16 +419,16 @@ Public Class NTSD
                     If cTest.Step1 = 8 Then
                         cMain.send(cTest.TopFlr)
                         cMain.wait(200)
-                        cTest.L1("上方向の機能確認を行っています。" & Chr(13) & Chr(10) & _
+                        cTest.L1("上方向の機能確認を行っています。" & vbCrLf & _
                                  "しばらくお待ちください。")
                     Else
                         cMain.send(cTest.BtmFlr)
                         cMain.wait(200)
-                        cTest.L1("下方向の機能確認を行っています。" & Chr(13) & Chr(10) & _
+                        cTest.L1("下方向の機能確認を行っています。" & vbCrLf & _
                                  "しばらくお待ちください。")
                     End If
 
-                    cMain.send(Chr(13))
+                    cMain.send(vbCr)
                     cTest.Step1 += 1
                     cMain.wait(200)
 
@@ -445,12 +445,12 @@ Public Class NTSD
                 If cMain.zkipFlg = 1 Then
                     cTest.B1("下部リミット確認")
                     cTest.B2("上部リミット確認")
-                    cTest.L1("下部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                             "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & Chr(13) & Chr(10) & _
-                             "移動してから「下部リミット確認」を押してください。" & Chr(13) & Chr(10) & _
-                             " " & Chr(13) & Chr(10) & _
-                             "上部部リミットの確認をする場合" & Chr(13) & Chr(10) & _
-                             "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & Chr(13) & Chr(10) & _
+                    cTest.L1("下部リミットの確認をする場合" & vbCrLf & _
+                             "かごを最下階より２階床以上上の階（2停止の場合は最上階）に" & vbCrLf & _
+                             "移動してから「下部リミット確認」を押してください。" & vbCrLf & _
+                             " " & vbCrLf & _
+                             "上部部リミットの確認をする場合" & vbCrLf & _
+                             "かごを最上階より２階床以上下の階（2停止の場合は最下階）に" & vbCrLf & _
                              "移動してから「上部リミット確認」を押してください。")
                 ElseIf cTest.Step1 = 0 Then
                     cMain.send("M222") 'エラーログを読み込みます
@@ -467,14 +467,14 @@ Public Class NTSD
                 ElseIf cTest.Step1 = 3 Then
                     cMain.send(cTest.BtmFlr)
                     cMain.wait(200)
-                    cMain.send(Chr(13))
+                    cMain.send(vbCr)
                     cMain.wait(200)
 
                 ElseIf cTest.Step1 = 6 Or cTest.Step1 = 11 Then
                     ' Advances 6 to 7 or 11 to 12, where the Stop Cont.P screen is looked for
                     ' again for that direction.
                     cTest.Step1 += 1
-                    cMain.send(Chr(13))
+                    cMain.send(vbCr)
                     cMain.wait(200)
                     cTest.B2("")
                 ElseIf cTest.Step1 = 16 Then

@@ -99,7 +99,7 @@ Public Class SignalTime
                         cTest.T1("")
                         cTest.T2("")
                         cTest.L2("～内容説明～")
-                        cTest.L1("信号やリレー等の動作時間を確認するための機能です。" & Chr(13) & Chr(10) & "実行したい機能を選択して下さい。")
+                        cTest.L1("信号やリレー等の動作時間を確認するための機能です。" & vbCrLf & "実行したい機能を選択して下さい。")
 
                         cTest.B1("LBoff-BSoff")
                         cTest.B2("")
@@ -124,7 +124,7 @@ Public Class SignalTime
                 '選択状態に寄って動作を変化させる
                 Select Case selectedFunction
                     Case functionList.Undefined
-                        MsgBox("機能が定義されていません" & Chr(13) & Chr(10) & "ツールを再起動してください")
+                        MsgBox("機能が定義されていません" & vbCrLf & "ツールを再起動してください")
                         cTest.Hide()
                         cSelectTest.Show()
                         Exit Sub
@@ -289,7 +289,7 @@ Public Class SignalTime
 
                         ''BS2
                         sigtime.bs.from_CLBoff_to_bs2off = tmp2
-                        cTest.L1("LB relay off -> BS off" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "BS1 : " & sigtime.bs.from_CLBoff_to_bs1off & Chr(13) & Chr(10) & "BS2 : " & sigtime.bs.from_CLBoff_to_bs2off)
+                        cTest.L1("LB relay off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & sigtime.bs.from_CLBoff_to_bs1off & vbCrLf & "BS2 : " & sigtime.bs.from_CLBoff_to_bs2off)
                     Else
                         cMain.send("M", 0)
                         ' A miss moves to step 0, so this page is not parsed again until the page
@@ -314,7 +314,7 @@ Public Class SignalTime
 
                         ''BS2
                         sigtime.bs.from_LBoff_to_BS2off = tmp2
-                        cTest.L1("LB command off -> BS off" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "BS1 : " & sigtime.bs.from_LBoff_to_BS1off & Chr(13) & Chr(10) & "BS2 : " & sigtime.bs.from_LBoff_to_BS2off)
+                        cTest.L1("LB command off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & sigtime.bs.from_LBoff_to_BS1off & vbCrLf & "BS2 : " & sigtime.bs.from_LBoff_to_BS2off)
                     Else
                         cMain.send("M", 0)
                         stepflg.brakeswitch_step = 0

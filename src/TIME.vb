@@ -75,7 +75,7 @@ Public Class TIME
                     cMain.send("M142", 0)
                 End If
                 cMain.Ansi_Buf = New String(1, 17) {}
-                cTest.L1("時計の設定変更を行います。" & Chr(13) & Chr(10) & "変更する値をキーパッドから入力してください。" & Chr(13) & Chr(10) & "「登録」で変更、「クリア」で入力文字を1文字消去できます。" & Chr(13) & Chr(10) & "設定画面は「時」⇔「分」⇔「秒」⇔「日」⇔「月」⇔「年」⇔「曜日(※)」⇔「時」⇔…の順で推移します。" & Chr(13) & Chr(10) & "(「曜日」の設定が不要な場合もあります。)")
+                cTest.L1("時計の設定変更を行います。" & vbCrLf & "変更する値をキーパッドから入力してください。" & vbCrLf & "「登録」で変更、「クリア」で入力文字を1文字消去できます。" & vbCrLf & "設定画面は「時」⇔「分」⇔「秒」⇔「日」⇔「月」⇔「年」⇔「曜日(※)」⇔「時」⇔…の順で推移します。" & vbCrLf & "(「曜日」の設定が不要な場合もあります。)")
                 ' type is set before "0" is sent, so the next Tick already runs in setting mode.
                 type = 1
                 cMain.send("0", 0)
@@ -102,7 +102,7 @@ Public Class TIME
             Case "登録"
                 ' CR commits the value. The buffer is then cleared so the next screen starts
                 ' empty.
-                cMain.send(Chr(13), 0)
+                cMain.send(vbCr, 0)
                 cMain.Ansi_Buf = New String(1, 17) {}
                 If cMain.zkipFlg = 1 Then
                     cMain.TimeZero()
@@ -138,13 +138,13 @@ Public Class TIME
                 cHelp.fSize = 14
                 cHelp.lbl1.Font = New Font(cMain.fName, cHelp.fSize)
                 ' The values run from 0 = Sunday to 6 = Saturday.
-                cHelp.lbl1.Text = "曜日設定値の詳細です。" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & _
-                                  "  0 : 日曜日(SUN)" & Chr(13) & Chr(10) & _
-                                  "  1 : 月曜日(MON)" & Chr(13) & Chr(10) & _
-                                  "  2 : 火曜日(TUE)" & Chr(13) & Chr(10) & _
-                                  "  3 : 水曜日(WED)" & Chr(13) & Chr(10) & _
-                                  "  4 : 木曜日(THU)" & Chr(13) & Chr(10) & _
-                                  "  5 : 金曜日(FRI)" & Chr(13) & Chr(10) & _
+                cHelp.lbl1.Text = "曜日設定値の詳細です。" & vbCrLf & vbCrLf & _
+                                  "  0 : 日曜日(SUN)" & vbCrLf & _
+                                  "  1 : 月曜日(MON)" & vbCrLf & _
+                                  "  2 : 火曜日(TUE)" & vbCrLf & _
+                                  "  3 : 水曜日(WED)" & vbCrLf & _
+                                  "  4 : 木曜日(THU)" & vbCrLf & _
+                                  "  5 : 金曜日(FRI)" & vbCrLf & _
                                   "  6 : 土曜日(SAT)"
                 cHelp.Text = SendTxt
                 cHelp.Show()

@@ -39,7 +39,7 @@ Public Class UCMP
                     cTest.B1("次へ")
                     cTest.B8("終了")
                     cTest.L2("～内容説明～")
-                    cTest.L1("待機ブレーキの動作テストを行う機能です。" & Chr(13) & Chr(10) & "ツールをUCMP BOX内の UCMPB に接続してください。" & Chr(13) & Chr(10) & "UCMPBに接続していない場合は""終了""を押して接続し直してください。")
+                    cTest.L1("待機ブレーキの動作テストを行う機能です。" & vbCrLf & "ツールをUCMP BOX内の UCMPB に接続してください。" & vbCrLf & "UCMPBに接続していない場合は""終了""を押して接続し直してください。")
                     cTest.Step1 = 3
                 Else
                     cTest.T1("")
@@ -47,7 +47,7 @@ Public Class UCMP
                     cTest.B1("")
                     cTest.B8("終了")
                     cTest.L2("")
-                    cTest.L1("UCMPBと通信していません。" & Chr(13) & Chr(10) & "ケーブルがUCMPBに接続されているか確認してください。")
+                    cTest.L1("UCMPBと通信していません。" & vbCrLf & "ケーブルがUCMPBに接続されているか確認してください。")
                 End If
             Case 3
                 'ここで停止してる
@@ -67,7 +67,7 @@ Public Class UCMP
                     cTest.B1("次へ")
                     cTest.B8("終了")
                     cTest.L2("")
-                    cTest.L1("残り時間内にテストを実施しないと制止します。" & Chr(13) & Chr(10) & "テストを実施しますか？" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "実施する場合は""次へ""を押してください。" & Chr(13) & Chr(10) & "実施しない場合は""終了""を押してください。" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "制止するまでの残り時間 : " & cTest.MT2)
+                    cTest.L1("残り時間内にテストを実施しないと制止します。" & vbCrLf & "テストを実施しますか？" & vbCrLf & vbCrLf & "実施する場合は""次へ""を押してください。" & vbCrLf & "実施しない場合は""終了""を押してください。" & vbCrLf & vbCrLf & "制止するまでの残り時間 : " & cTest.MT2)
                     cTest.Step1 = 6
                 Else
                     cTest.T1("")
@@ -75,12 +75,12 @@ Public Class UCMP
                     cTest.B1("")
                     cTest.B8("終了")
                     cTest.L2("")
-                    cTest.L1("UCMPBと通信していません。" & Chr(13) & Chr(10) & "ケーブルがUCMPBに接続されているか確認してください。")
+                    cTest.L1("UCMPBと通信していません。" & vbCrLf & "ケーブルがUCMPBに接続されているか確認してください。")
                 End If
                 '保持継続
             Case 6
                 ' Redrawn each tick so the remaining time from MT2 stays current.
-                cTest.L1("残り時間内にテストを実施しないと制止します。" & Chr(13) & Chr(10) & "テストを実施しますか？" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "実施する場合はインスペクションモードにしてから""次へ""を押してください。" & Chr(13) & Chr(10) & "実施しない場合は""終了""を押してください。" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "制止するまでの残り時間 : " & cTest.MT2)
+                cTest.L1("残り時間内にテストを実施しないと制止します。" & vbCrLf & "テストを実施しますか？" & vbCrLf & vbCrLf & "実施する場合はインスペクションモードにしてから""次へ""を押してください。" & vbCrLf & "実施しない場合は""終了""を押してください。" & vbCrLf & vbCrLf & "制止するまでの残り時間 : " & cTest.MT2)
 
             Case 7
                 cTest.Wait_Text()
@@ -96,7 +96,7 @@ Public Class UCMP
                     cTest.B1("テスト実施")
                     cTest.B8("終了")
                     cTest.L2("")
-                    cTest.L1("待機型ブレーキを落とし動作確認を実施します。" & Chr(13) & Chr(10) & "インスペクションスイッチを入れてから""テスト実施""を押してください。" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & "テストを行わない場合は""終了""を押してください。")
+                    cTest.L1("待機型ブレーキを落とし動作確認を実施します。" & vbCrLf & "インスペクションスイッチを入れてから""テスト実施""を押してください。" & vbCrLf & vbCrLf & "テストを行わない場合は""終了""を押してください。")
                     cTest.Step1 = 9
                 Else
                     cTest.T1("")
@@ -104,7 +104,7 @@ Public Class UCMP
                     cTest.B1("")
                     cTest.B8("終了")
                     cTest.L2("")
-                    cTest.L1("UCMPBと通信していません。" & Chr(13) & Chr(10) & "ケーブルがUCMPBに接続されているか確認してください。")
+                    cTest.L1("UCMPBと通信していません。" & vbCrLf & "ケーブルがUCMPBに接続されているか確認してください。")
                 End If
             Case 9
                 '止まる
@@ -120,7 +120,7 @@ Public Class UCMP
                 If ucmp_counter >= 19 Then
                     cTest.Step1 = 11
                 ElseIf ucmp_counter = 0 Then
-                    cMain.send(Chr(13), 0)
+                    cMain.send(vbCr, 0)
                     ucmp_counter += 1
                 Else
                     ucmp_counter += 1

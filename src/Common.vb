@@ -22,7 +22,7 @@ Public Module Common
     '各画面のクラスを宣言
     Public cCountTimer As CountTimer = Nothing
     ''' <summary>
-    ''' All window fields start as Nothing. UCMrelay uses cTest and cMain without a check, so both
+    ''' All window fields start as Nothing. UCMPRelay uses cTest and cMain without a check, so both
     ''' must be assigned before its Load or Tick runs.
     ''' </summary>
     Public cHelp As Help = Nothing

@@ -1,9 +1,9 @@
 Public Class DBPandSrelay
     ''' <summary>
-    ''' Holds a relay value: 1 for DBP, 2 for the safety relay. It picks which menu entry to stop on
+    ''' The relay chosen, relay.DBP or relay.Safty. It picks which menu entry to stop on
     ''' and which text the data view shows.
     ''' </summary>
-    Dim junction_Flg As Int32 = 0
+    Dim selectedRelay As Int32 = 0
     Dim dbp_StepFlg As Int32 = 0
     ''' <summary>
     ''' Counts polls that got no expected reply. Past 5 in the menu check or past 8 in the menu
@@ -81,21 +81,21 @@ Public Class DBPandSrelay
                 End If
             Case STEP_.SarchRelayMenu
                 ' The "DBP off" and "S  off" entries sit side by side. ">" moves from DBP to S and
-                ' "<" moves back, until the entry for junction_Flg is showing.
+                ' "<" moves back, until the entry for selectedRelay is showing.
                 If realtime_monitor_1 Like "*DBP off*" Then
-                    If junction_Flg = relay.DBP Then
+                    If selectedRelay = relay.DBP Then
                         cTest.initialize_all()
                         cTest.lbl1.BringToFront()
                         cTest.Change_lbl1_Range(9, 12, 286, 619)
 
                         cTest.Step1 = STEP_.ShowRelayData
-                    ElseIf junction_Flg = relay.Safty Then
+                    ElseIf selectedRelay = relay.Safty Then
                         cMain.send(">")
                     End If
                 ElseIf realtime_monitor_1 Like "*S  off*" Then
-                    If junction_Flg = relay.DBP Then
+                    If selectedRelay = relay.DBP Then
                         cMain.send("<")
-                    ElseIf junction_Flg = relay.Safty Then
+                    ElseIf selectedRelay = relay.Safty Then
                         cTest.initialize_all()
                         cTest.lbl1.BringToFront()
                         cTest.Change_lbl1_Range(9, 12, 286, 619)
@@ -122,7 +122,7 @@ Public Class DBPandSrelay
                 time = tmpStr.Split(" "c)
                 If time.Length < 5 Then ReDim Preserve time(4)
 
-                If junction_Flg = relay.DBP Then
+                If selectedRelay = relay.DBP Then
                     cTest.initialize_all()
                     cTest.lbl1.BringToFront()
                     cTest.Change_lbl1_Range(9, 12, 286, 619)
@@ -131,7 +131,7 @@ Public Class DBPandSrelay
                              vbCrLf & vbCrLf & "DBP offまでの時間" & vbCrLf & "最新　[ms]：" & time(0) & vbCrLf & "前回　[ms]：" & time(2) & vbCrLf & "前々回[ms]：" & time(4))
                     cTest.B1("DBPリレーテスト")
                     cTest.B2("Sリレーのデータを表示")
-                ElseIf junction_Flg = relay.Safty Then
+                ElseIf selectedRelay = relay.Safty Then
                     cTest.lbl1.BringToFront()
                     cTest.Change_lbl1_Range(9, 12, 286, 619)
                     cTest.L1("ノーマル運転で走行させ、走行中にミッションキーでドアを開け" & vbCrLf & "非常停止させて下さい。" & vbCrLf & vbCrLf & "セーフティリレー offまでの時間" & vbCrLf & _
@@ -168,7 +168,7 @@ Public Class DBPandSrelay
                     cTest.initialize_all()
                     cTest.L1("")
                     cTest.L2("")
-                    junction_Flg = relay.DBP
+                    selectedRelay = relay.DBP
                     cTest.Step1 = STEP_.CheckzkipAndEnterRelayMenu
                     cTest.btn1.Text = ""
                     cTest.btn2.Text = ""
@@ -180,7 +180,7 @@ Public Class DBPandSrelay
                     cTest.initialize_all()
                     cTest.L1("")
                     cTest.L2("")
-                    junction_Flg = relay.Safty
+                    selectedRelay = relay.Safty
                     cTest.Step1 = STEP_.CheckzkipAndEnterRelayMenu
                     cTest.btn1.Text = ""
                     cTest.btn2.Text = ""
@@ -202,7 +202,7 @@ Public Class DBPandSrelay
                 If cTest.Step1 = STEP_.ShowRelayData Then
                     ' Step1 stays on ShowRelayData, so the next tick redraws the text for the
                     ' relay chosen here once the cursor has moved.
-                    junction_Flg = relay.Safty
+                    selectedRelay = relay.Safty
                     cMain.send(">")
                     cTest.B1("")
                     cTest.B2("")
@@ -210,7 +210,7 @@ Public Class DBPandSrelay
 
             Case "DBPリレーのデータを表示"
                 If cTest.Step1 = STEP_.ShowRelayData Then
-                    junction_Flg = relay.DBP
+                    selectedRelay = relay.DBP
                     cMain.send("<")
                     cTest.B1("")
                     cTest.B2("")

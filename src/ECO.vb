@@ -284,7 +284,7 @@ Public Class ECO
                     ElseIf cTest.Step1 = 5 Then
                         cMain.send("M222")
                         cMain.wait(200)
-                        cTest.i = 0
+                        cTest.LogPage = 0
                         cTest.B1("")
                         cTest.Step1 = 6
                         cTest.L1("MCSSエラーログのデータを確認しています。")

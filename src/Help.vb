@@ -2,7 +2,7 @@ Public Class Help
 
     Public fSize As Single
 
-    Private Sub btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn.Click
+    Private Sub btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn.Click
         ' Hidden rather than closed, so the instance can be shown again.
         Me.Hide()
     End Sub

@@ -182,7 +182,7 @@ Public Class Main
         cSelectTest.btn5.Text = txt
     End Sub
 
-    Private Sub SelectType_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub Main_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If Serial1.IsOpen Then
             SerialClose()
         End If
@@ -265,7 +265,7 @@ Public Class Main
         Try
             Do While Serial1.IsOpen AndAlso rcvThread Is System.Threading.Thread.CurrentThread
                 If Serial1.BytesToRead > 0 Then
-                    SerialPort1_DataReceived(Serial1, Nothing)
+                    Serial1_DataReceived(Serial1, Nothing)
                 Else
                     System.Threading.Thread.Sleep(20)
                 End If
@@ -532,12 +532,12 @@ Public Class Main
     ''' printing text, 255 after a disconnect. Rows are Y = 0 or 1, and columns are 1-based,
     ''' normally kept within 1..16.
     ''' </summary>
-    Private Sub AddData2(ByVal strbyte() As Byte, ByVal line As Integer)
+    Private Sub AddData2(ByVal strbyte() As Byte, ByVal length As Integer)
         Dim d As New AddDataDelegate(AddressOf AddData)
 
         Dim int_count1, x1, x2, i As Integer
 
-        For int_count1 = 0 To line - 1
+        For int_count1 = 0 To length - 1
             '電源投入時またはSVT電源切断後の最初の受信データは読み飛ばし
             If Flg = 0 Then
                 Flg = 0
@@ -786,7 +786,7 @@ Public Class Main
                 '------------------------------------------------
                 'Mitsubishi
                 '------------------------------------------------
-                If Flg = 255 And line = 6 Then
+                If Flg = 255 And length = 6 Then
                     s_buf = Chr(strbyte(int_count1)) + Chr(strbyte(int_count1 + 1)) + Chr(strbyte(int_count1 + 2)) +
                             Chr(strbyte(int_count1 + 3)) + Chr(strbyte(int_count1 + 4)) + Chr(strbyte(int_count1 + 5))
                 End If
@@ -801,8 +801,8 @@ Public Class Main
     End Sub
 
     'シリアルポートデータ受信イベント
-    Delegate Sub AddDataDelegate2(ByVal strbyte() As Byte, ByVal line As Integer)
-    Private Sub SerialPort1_DataReceived(sender As Object, _
+    Delegate Sub AddDataDelegate2(ByVal strbyte() As Byte, ByVal length As Integer)
+    Private Sub Serial1_DataReceived(sender As Object, _
           e As System.IO.Ports.SerialDataReceivedEventArgs) _
             Handles Serial1.DataReceived
 
@@ -812,7 +812,7 @@ Public Class Main
         'バッファ用
         Dim tmp As String
         Dim strbyte(200) As Byte
-        Dim line As Integer
+        Dim length As Integer
 
 
         '受信実行時
@@ -820,9 +820,9 @@ Public Class Main
 
             'シリアルポートから読み込み
             Try
-                ' Read returns how many bytes actually arrived, at most 200. line carries that
+                ' Read returns how many bytes actually arrived, at most 200. length carries that
                 ' count, so only those bytes of strbyte are parsed.
-                line = Serial1.Read(strbyte, 0, 200)
+                length = Serial1.Read(strbyte, 0, 200)
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
                 Exit Sub
@@ -838,9 +838,9 @@ Public Class Main
 
                 If f6resultFlg = 1 Then     '←ここが1(送信済み)ならば受信を6長さへ制御
 
-                    If line = 6 Then
+                    If length = 6 Then
                         f6resultFlg = 0
-                    ElseIf line > 6 Then
+                    ElseIf length > 6 Then
                         Try
                             ' IndexOf returns -1 when "SN" is missing, so Substring throws. The
                             ' empty result then leaves strbyte unchanged.
@@ -851,18 +851,18 @@ Public Class Main
 
                         If tmp.Length = 6 Then
                             If IsNumeric(tmp.Substring(2)) Then
-                                line = 6
+                                length = 6
                                 Dim buf As Byte() = System.Text.Encoding.GetEncoding(932).GetBytes(tmp)
-                                Buffer.BlockCopy(buf, 0, rcvbyte, 0, line)
-                                Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, line)
+                                Buffer.BlockCopy(buf, 0, rcvbyte, 0, length)
+                                Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, length)
                             End If
                         End If
                         f6resultFlg = 0 '受信完了
                     Else        '受信データ数1以上6未満
                         ' Short reads are appended to rcvbyte at rcvcnt until at least 6 bytes
                         ' have come in. Fewer than 6 returns without updating the display.
-                        Buffer.BlockCopy(strbyte, 0, rcvbyte, rcvcnt, line)
-                        rcvcnt = rcvcnt + line
+                        Buffer.BlockCopy(strbyte, 0, rcvbyte, rcvcnt, length)
+                        rcvcnt = rcvcnt + length
 
                         If rcvcnt < 6 Then  'まだ6バイト揃っていない
                             Exit Sub
@@ -876,10 +876,10 @@ Public Class Main
                             End Try
                             If tmp.Length = 6 Then
                                 If IsNumeric(tmp.Substring(2)) Then
-                                    line = 6
+                                    length = 6
                                     Dim buf As Byte() = System.Text.Encoding.GetEncoding(932).GetBytes(tmp)
-                                    Buffer.BlockCopy(buf, 0, rcvbyte, 0, line)
-                                    Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, line)
+                                    Buffer.BlockCopy(buf, 0, rcvbyte, 0, length)
+                                    Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, length)
                                 End If
                             End If
                         Else '6バイトジャストのとき
@@ -890,8 +890,8 @@ Public Class Main
                                 'フレームのスタートが"SN"となっていない
                                 Exit Sub
                             End If
-                            line = 6
-                            Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, line)
+                            length = 6
+                            Buffer.BlockCopy(rcvbyte, 0, strbyte, 0, length)
                         End If
                         f6resultFlg = 0 '受信完了
                     End If
@@ -901,7 +901,7 @@ Public Class Main
             End If
             ' DataReceived runs on a worker thread, so parsing and control access are handed to
             ' the UI thread with BeginInvoke.
-            Me.BeginInvoke(d2, strbyte, line)
+            Me.BeginInvoke(d2, strbyte, length)
         Else
             ' When RFlg is not 1, incoming bytes are thrown away rather than kept for later.
             Serial1.DiscardInBuffer()
@@ -939,7 +939,7 @@ Public Class Main
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn1.Click
+    Private Sub 決定_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn1.Click
         f6resultFlg = 0                     'HP2切断を確認の場合を考慮
         Dim tx As String = txt1.Text
 
@@ -1059,12 +1059,12 @@ Public Class Main
         send(Chr(&H7F))
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nbt.Click
+    Private Sub nbt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nbt.Click
         ' The cb1 index is the case number itself. The default index 10 sends "M".
         sendcmd(cb1.SelectedIndex)
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbt.Click
+    Private Sub cbt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbt.Click
         ' The cb2 items map onto cases 13 to 26 in order, so the designer list must stay in step
         ' with sendcmd. The default index 11, "GO ON", sends ">".
         sendcmd(cb2.SelectedIndex + 13)

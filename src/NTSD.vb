@@ -435,9 +435,9 @@ Public Class NTSD
                 End If
 
             Case "ログ確認"
-                ' Moves 9 to 10 or 14 to 15. i is reset before the log is paged in that step.
+                ' Moves 9 to 10 or 14 to 15. LogPage is reset before the log is paged in that step.
                 cTest.Step1 += 1
-                cTest.i = 0
+                cTest.LogPage = 0
                 cMain.send("M222")
                 cTest.L1("エラーログを確認しています。")
 

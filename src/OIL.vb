@@ -372,7 +372,7 @@ Public Class OIL
                     ElseIf cTest.Step1 = 6 Then
 
                         cMain.send("M222", 0)
-                        cTest.i = 0
+                        cTest.LogPage = 0
                         cTest.Step1 = 7
                         cTest.L1("MCSSのログデータを確認しています。")
                     ElseIf cTest.Step1 = 7 Then

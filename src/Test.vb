@@ -10,7 +10,7 @@ Public Class Test
     ''' </summary>
     Public TimerStop As Integer = 0
     Public wait_max_count As Integer = 0
-    Public i As Integer = 0
+    Public LogPage As Integer = 0
     Public Buf As String = ""
     Public SetUpTxt(1) As String
     Public TopFlr As Integer = 0
@@ -267,8 +267,8 @@ Public Class Test
     ''' エラーログを1ページずつ確認します。確認するページが残っている間 True を返します。
     ''' </summary>
     Public Function LoopLogChk() As Boolean
-        i = i + 1
-        Return i < LOG_PAGE_MAX
+        LogPage = LogPage + 1
+        Return LogPage < LOG_PAGE_MAX
     End Function
     Private Const LOG_PAGE_MAX As Integer = 10
 

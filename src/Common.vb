@@ -76,7 +76,6 @@ Public Module Common
     ''' </summary>
     Public Function ConvertStringToSvtValue(ByVal strValue As String) As String
         Dim Cmd As Byte = 0
-        Dim ReturnValue As String = ""
 
         Select Case strValue
             Case "ENTER"
@@ -114,8 +113,7 @@ Public Module Common
             Case "ENTCALL"
                 Cmd = &H59
         End Select
-        ReturnValue = Chr(Cmd)
-        Return ReturnValue
+        Return Chr(Cmd)
 
     End Function
 

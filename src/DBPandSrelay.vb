@@ -112,14 +112,10 @@ Public Class DBPandSrelay
                 End If
 
             Case STEP_.ShowRelayData
-                Dim time() As String
-
-                Dim tmpStr As String = ""
-                tmpStr = Trim(realtime_monitor_2)
                 ' Split on a single space, so a double space gives an empty token. "12  15" splits
                 ' into "12", "" and "15". Tokens 0, 2 and 4 are read below; a shorter line is
                 ' extended to five tokens, and the missing ones show empty.
-                time = tmpStr.Split(" "c)
+                Dim time() As String = Trim(realtime_monitor_2).Split(" "c)
                 If time.Length < 5 Then ReDim Preserve time(4)
 
                 If selectedRelay = relay.DBP Then
@@ -154,7 +150,6 @@ Public Class DBPandSrelay
                         End If
                     End If
                 ElseIf realtime_monitor_1 Like "*DBP test*" Then
-                    Dim time() As String = Split(realtime_monitor_2, " ")
                     cTest.Wait_Text()
                 End If
         End Select

@@ -113,9 +113,9 @@ Public Class ECO
                     cTest.BtmFlr = cTest.GetParam()
                     cMain.send(">")
                 ElseIf cTest.MT1 Like "*CAR NON ST*" Then
-                    ' The CAR NON ST value becomes the countdown shown to the technician. CInt
+                    ' The CAR NON ST value becomes the countdown shown to the technician. GetParam
                     ' throws if the parameter is not numeric.
-                    cMain.TimerCount = CInt(cTest.GetParam())
+                    cMain.TimerCount = cTest.GetParam()
                     cMain.send("M111")
                     cTest.Step1 = 3
                 Else
@@ -131,9 +131,9 @@ Public Class ECO
                 cTest.T2("")
 
                 ' Buf is the floor number cut from the start of MT1. If it is not numeric, polling
-                ' stops here. CInt(TopFlr) throws if TopFlr was never read.
+                ' stops here.
                 If IsNumeric(cTest.Buf) Then
-                    If CInt(cTest.TopFlr) = CInt(cTest.Buf) Then
+                    If cTest.TopFlr = CInt(cTest.Buf) Then
                         If Not cTest.MT1 Like "*d*" Then
                             ' Polling stops before the modal prompt so the next tick does not ask
                             ' again. It resumes after the 3 s wait for the car to start moving.

@@ -60,8 +60,8 @@ Public Class Main
 
     'Debug
     Private vTxt As String = My.Application.Info.Version.ToString()
-    Private scnTxt As String = My.Application.Info.ProductName.ToString()
-    Private cTxt As String = My.Application.Info.Copyright.ToString()
+    Private scnTxt As String = My.Application.Info.ProductName
+    Private cTxt As String = My.Application.Info.Copyright
     Private TimCnt As Integer = 0
     Private conCnt As Integer = 0
 
@@ -394,14 +394,11 @@ Public Class Main
     ''' </summary>
     Public Sub send(ByVal data As String, Optional ByVal callerFunction_number As Integer = 0)
         'callerFunction_number is for debugging reasons.
-        Dim data_s As String
-        data_s = ""
         If DataSend_Stop = False AndAlso Serial1.IsOpen Then
             If Not data.Length = 0 Then
-                data_s = Str_L(data, 1)
                 Try
                     'シリアルポートに書き込み
-                    Serial1.Write(data_s)
+                    Serial1.Write(Str_L(data, 1))
                     wait(300)
                 Catch ex As Exception
                     If MsgBox(ex.Message, MsgBoxStyle.YesNo, ex.Source) = MsgBoxResult.Yes Then
@@ -988,15 +985,11 @@ Public Class Main
     End Sub
 
     Public Function Str_L(ByVal str As String, ByVal len As Integer) As String
-        Dim n As String
-        n = Microsoft.VisualBasic.Left(str, len)
-        Return n
+        Return Microsoft.VisualBasic.Left(str, len)
     End Function
 
     Public Function Str_R(ByVal str As String, ByVal len As Integer) As String
-        Dim n As String
-        n = Microsoft.VisualBasic.Right(str, len)
-        Return n
+        Return Microsoft.VisualBasic.Right(str, len)
     End Function
 
     Public Sub wait(ByVal msec As Integer)

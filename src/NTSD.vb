@@ -248,7 +248,7 @@ Public Class NTSD
 
                     End If
 
-                ElseIf cTest.MT1.ToString Like "*first*" Then
+                ElseIf cTest.MT1 Like "*first*" Then
                     '機能にないエレべ
                     cTest.L1("このエレベータは" & vbCrLf & _
                              "リミット(強制停止)スイッチ機能確認には対応していません")

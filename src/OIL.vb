@@ -217,8 +217,8 @@ Public Class OIL
                     cTest.L2("")
 
                     If IsNumeric(Buf) Then
-                        ' Both sides go through CInt, so a field "05" equals a TopFlr of 5.
-                        If CInt(cTest.TopFlr) = CInt(Buf) Then           ' 最上階にあるか？
+                        ' Buf goes through CInt, so a field "05" equals a TopFlr of 5.
+                        If cTest.TopFlr = CInt(Buf) Then           ' 最上階にあるか？
                             ' The timer is paused so no tick re-reads the position while the
                             ' dialog is open.
                             cTest.TimerStop = 1

@@ -273,22 +273,16 @@ Public Class SignalTime
                 Case 1
                     If realtime_monitor_1 Like "*LBrly->*" AndAlso realtime_monitor_1 Like "*BS OFF*" Then
                         Dim tmp As String           'そのままだとカットできないので置き換え
-                        Dim tmp1 As String           'そのままだとカットできないので置き換え
-                        Dim tmp2 As String           'そのままだとカットできないので置き換え
                         tmp = realtime_monitor_2 '"......BS1 = 1234....BS2 = 5678.."
 
                         ' Takes the 4 characters that start 4 past "BS1". For example, "BS1=1234"
                         ' gives "1234". If "BS1" is absent, IndexOf returns -1 and the read starts
                         ' at index 3. Mid gives fewer characters, or none, if the line is too short.
-                        tmp1 = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
-
-                        tmp2 = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
-
                         ''BS1
-                        sigtime.bs.from_CLBoff_to_bs1off = tmp1
+                        sigtime.bs.from_CLBoff_to_bs1off = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
 
                         ''BS2
-                        sigtime.bs.from_CLBoff_to_bs2off = tmp2
+                        sigtime.bs.from_CLBoff_to_bs2off = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
                         cTest.L1("LB relay off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & sigtime.bs.from_CLBoff_to_bs1off & vbCrLf & "BS2 : " & sigtime.bs.from_CLBoff_to_bs2off)
                     Else
                         cMain.send("M", 0)
@@ -301,19 +295,13 @@ Public Class SignalTime
                 Case 2
                     If realtime_monitor_1 Like "*LBcmd->*" AndAlso realtime_monitor_1 Like "*BS OFF*" Then
                         Dim tmp As String           'そのままだとカットできないので置き換え
-                        Dim tmp1 As String           'そのままだとカットできないので置き換え
-                        Dim tmp2 As String           'そのままだとカットできないので置き換え
                         tmp = realtime_monitor_2 '"......BS1 = 1234....BS2 = 5678.."
 
-                        tmp1 = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
-
-                        tmp2 = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
-
                         ''BS1
-                        sigtime.bs.from_LBoff_to_BS1off = tmp1
+                        sigtime.bs.from_LBoff_to_BS1off = Mid(tmp, tmp.IndexOf("BS1") + 5, 4)
 
                         ''BS2
-                        sigtime.bs.from_LBoff_to_BS2off = tmp2
+                        sigtime.bs.from_LBoff_to_BS2off = Mid(tmp, tmp.IndexOf("BS2") + 5, 4)
                         cTest.L1("LB command off -> BS off" & vbCrLf & vbCrLf & "BS1 : " & sigtime.bs.from_LBoff_to_BS1off & vbCrLf & "BS2 : " & sigtime.bs.from_LBoff_to_BS2off)
                     Else
                         cMain.send("M", 0)

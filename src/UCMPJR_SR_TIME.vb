@@ -117,25 +117,19 @@ Public Class UCMPJR_SR_TIME
                 End If
             Case 6
                 If realtime_monitor_1 Like "*MEASURING*" Then
-                    Dim nokori As Integer = 0
-                    nokori = 0
-
                     ' Takes the two characters before the last one, so a line ending "15s" gives
                     ' 15. A non-numeric pair throws InvalidCastException when stored in the
                     ' Integer.
-                    nokori = Left(Right(realtime_monitor_2, 3), 2)
+                    Dim nokori As Integer = Left(Right(realtime_monitor_2, 3), 2)
                     cTest.Change_txt1_FontSize(12, HorizontalAlignment.Center)
                     cTest.Change_txt2_FontSize(12, HorizontalAlignment.Center)
                     cTest.T1("テスト中")
                     cTest.T2("残り時間　" & nokori & " s")
                 ElseIf realtime_monitor_1 Like "*1ON*" Then
-                    Dim sr1 As String = ""
-                    Dim sr2 As String = ""
-
                     ' Each reading is the last four characters of its line, so "...0123" shows as
                     ' 0123 ms.
-                    sr1 = Right(realtime_monitor_1, 4)
-                    sr2 = Right(realtime_monitor_2, 4)
+                    Dim sr1 As String = Right(realtime_monitor_1, 4)
+                    Dim sr2 As String = Right(realtime_monitor_2, 4)
 
                     cTest.T1("")
                     cTest.T2("")

@@ -401,11 +401,8 @@ Public Class UCMPRelay
     End Function
 
     Private Function RecordUcmOffTime() As String()
-        Dim strTmp As String = ""
-
-        strTmp = Trim(realtime_monitor_2)
         ' Runs of spaces yield empty items, which are skipped below.
-        Dim array() As String = strTmp.Split(New Char() {" "c})
+        Dim array() As String = Trim(realtime_monitor_2).Split(New Char() {" "c})
 
         Try
             Dim strTmpArray() As String = {"none", "none", "none"}
